@@ -1,0 +1,3 @@
+Public Class frmCrypto
+
+End Class

@@ -1,0 +1,3 @@
+Public Module rules
+
+End Module
