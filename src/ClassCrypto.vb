@@ -82,7 +82,10 @@ Public Class ClassCrypto
             Dim LinePos As Integer
 
             Dim file As New System.IO.StreamReader(sourcefile, System.Text.Encoding.Default)
-            Dim fo As New System.IO.StreamWriter(sTargetFile, False, System.Text.Encoding.Default)
+            ' The description file holds one byte per character (Windows-1252) and CRLF line
+            ' ends, which UncryptFile reads byte by byte, whatever the platform's defaults are.
+            Dim fo As New System.IO.StreamWriter(sTargetFile, False, System.Text.Encoding.GetEncoding(1252))
+            fo.NewLine = vbCrLf
 
             Do While Not file.EndOfStream
                 sText = file.ReadLine()
