@@ -3,7 +3,12 @@
 set -e
 cd "$(dirname "$0")"
 dotnet build tests/NGTrace2.Tests -nologo -v q -clp:ErrorsOnly
+# The PG5 communication library stand-in, in the PG5 program folder that stubs/start.sh sets up.
+apps="stubs/PG5/PG5 V2.1.100"
+mkdir -p "$apps" stubs/PG5/Libs
+gcc -shared -fPIC -O2 -o "$apps/ScommDll52.dll" stubs/pcd/pcd.c
 if [ "$1" = "test" ]; then
+    export LD_LIBRARY_PATH="$PWD/$apps" MONO_IOMAP=all
     packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
-    mono "$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" tests/NGTrace2.Tests/bin/Debug/net48/NGTrace2.Tests.dll -parallel none
+    mono "$packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe" tests/NGTrace2.Tests/bin/Debug/net48/NGTrace2.Tests.dll -parallel none -noshadow
 fi

@@ -53,3 +53,43 @@ Module TestFiles
     End Function
 
 End Module
+
+''' <summary>
+''' The emulated PCD of the PG5 library stand-in: its memory file, the PG5 program folder and a
+''' stand-alone settings file that connects to it.
+''' </summary>
+Module TestPcd
+
+    Friend Const StartRegister As String = "R 100 = 4460448"   ' "D" mark and DB 4000
+
+    Friend Function UsePcd(ParamArray memory() As String) As String
+        Dim sDir As String = NewTempDir()
+        Dim sMemory As String = Path.Combine(sDir, "pcd.txt")
+        File.WriteAllLines(sMemory, memory)
+        Environment.SetEnvironmentVariable("NGTRACE_PCD_MEMORY", sMemory)
+        IsPG5AddOn = False
+        Directory.SetCurrentDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/PG5/PG5 V2.1.100"))
+        PG5AppsDir = Directory.GetCurrentDirectory()
+        SettingFileName = Path.Combine(sDir, "Trace.ngtr")
+        Dim cfg As New NGTraceConfig
+        cfg.initConfigFile(BufferTypes.User, SettingFileName, False, New PCDMedia)
+        For Each keyValue As String() In {({"CONNECTION", "BufferAddressInConfig", "0"}), ({"USER_BUFFER", "StartReg", "R 100"}),
+                                          ({"USER_BUFFER", "RecordLenght", "2"}), ({"USER_BUFFER", "Column", "2"}),
+                                          ({"USER_BUFFER", "Column1", "0,Long,0,,80,Temperature,%1d,0,1,0"}),
+                                          ({"USER_BUFFER", "Column2", "1,Long,0,,80,Pressure,%d,0,2,0"}),
+                                          ({"GoOnline", "Channel", "SOCKET"}), ({"GoOnline", "DeviceName", "127.0.0.1"}), ({"GoOnline", "AutoStation", "1"})}
+            WriteIniFile(SettingFileName, keyValue(0), keyValue(1), keyValue(2))
+        Next
+        Return sMemory
+    End Function
+
+    Friend Function OpenGateway(ByVal cfg As NGTraceConfig) As PG5Gateway
+        cfg.ReadConfig(SettingFileName)
+        cfg.setActiveBuffer(BufferTypes.User)
+        Dim gate As New PG5Gateway(cfg)
+        Assert.True(gate.OpenPG5())
+        gate.UpdateRecorLenght(cfg.Buffer.RecordLength)
+        Return gate
+    End Function
+
+End Module
