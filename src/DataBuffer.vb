@@ -1404,7 +1404,7 @@ Public Class DataBuffer
             'Note: first real data column = 3
             Dim iIndex As Integer = iCol - 3
             ' Columns without a config entry get DWord.
-            If iIndex > 0 And iIndex < _ColConfigList.Count Then
+            If iIndex >= 0 And iIndex < _ColConfigList.Count Then
                 Return _ColConfigList(iIndex).ValueSize
             Else
                 Return ValueSizes.DWord
@@ -1422,7 +1422,7 @@ Public Class DataBuffer
             'Note: first real data column = 3
             Dim iIndex As Integer = iCol - 3
             ' Columns without a config entry get Dec_0.
-            If iIndex > 0 And iIndex < _ColConfigList.Count Then
+            If iIndex >= 0 And iIndex < _ColConfigList.Count Then
                 Return _ColConfigList(iIndex).DisplayFormat
             Else
                 Return DisplayFormat.Dec_0

@@ -18,6 +18,10 @@ Public Class frmDataGrid
     ''' the cell menu.
     ''' </summary>
     Private _CurrentBufferIndex As Integer
+    ''' <summary>
+    ''' The column configuration last given to setColumnWidth, applied again after a buffer switch.
+    ''' </summary>
+    Private _ColumnConfig As List(Of BufferColumnConfig)
 
     'Filtering
     Friend Enum FilterMethods
@@ -119,6 +123,7 @@ Public Class frmDataGrid
     Friend Function setColumnWidth(ByRef ConfigList As List(Of BufferColumnConfig)) As Boolean
         Try
 
+            _ColumnConfig = ConfigList
             ' Set TimeStamp column format and column width
             Dim bColWidthSet As Boolean = False ' not set
             If dgvValues.Columns.Contains("PC-TimeStamp") Then
@@ -251,7 +256,11 @@ Public Class frmDataGrid
 
             ' bindDataToGrid calls fillCmbBuffer, which sets SelectedIndex and raises this event
             ' again. The _CmbLoading flag stops that from rebinding in a loop.
-            If Not _CmbLoading Then bindDataToGrid(cmbBuffer.SelectedIndex, False)
+            If Not _CmbLoading Then
+                bindDataToGrid(cmbBuffer.SelectedIndex, False)
+                ' Binding another table makes the grid generate its columns anew.
+                setColumnWidth(_ColumnConfig)
+            End If
             _CurrentBufferIndex = cmbBuffer.SelectedIndex
 
         Catch ex As Exception

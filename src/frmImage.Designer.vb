@@ -51,6 +51,12 @@ Partial Class frmImage
         Me.pbxImage.TabIndex = 6
         Me.pbxImage.TabStop = False
         '
+        'pbxToolTip
+        '
+        ' Under Mono a tooltip shows only while its form is the active one, which this form, placed
+        ' in the container's tab, never is.
+        Me.pbxToolTip.ShowAlways = True
+        '
         'btnSaveImage
         '
         Me.btnSaveImage.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)

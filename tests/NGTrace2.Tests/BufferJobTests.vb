@@ -1,0 +1,107 @@
+Imports NGTrace2
+
+Public Class BufferJobTests
+
+    Private Function ContainerWithBuffers(ByVal cfg As NGTraceConfig, ByVal iBuffers As Integer) As frmContainer
+        Dim container As New frmContainer
+        container.Show()
+        container.setConfig(cfg)
+        For i As Integer = 1 To iBuffers
+            Assert.True(container.addBuffer("buffer " & i))
+            ' One record per buffer, its number in the first column.
+            container.newData(cfg, New List(Of Integer) From {i, 0})
+        Next
+        Return container
+    End Function
+
+    Private Function GridOf(ByVal container As frmContainer) As DataGridView
+        Return CType(container.TabDataGrid.Controls(0), frmDataGrid).dgvValues
+    End Function
+
+    <Fact>
+    Public Sub ClearKeepsTheChosenBufferTheRemanentOneOrNone()
+        Dim cfg As NGTraceConfig = NewUserConfig("0,Long,0,,80,Number,%d,0,0,0", "1,Word,0,,80,Other,%d,0,0,0")
+        Dim container As NGTrace2.frmContainer = ContainerWithBuffers(cfg, 3)
+        Assert.True(container.clearBuffers(1))
+        Assert.Equal(1, container.BufferNumber)
+        Assert.Equal("2", GridOf(container).Rows(0).Cells("Number").Value)
+
+        container = ContainerWithBuffers(cfg, 3)
+        Assert.True(container.clearBuffers(-1))
+        Assert.Equal(1, container.BufferNumber)
+        Assert.Equal("1", GridOf(container).Rows(0).Cells("Number").Value)
+
+        container.clearBuffers(-2)
+        Assert.Equal(0, container.BufferNumber)
+        Assert.Equal(0, GridOf(container).Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub EleventhBufferIsRefusedAndTheCountTurnsRed()
+        Dim container As NGTrace2.frmContainer = ContainerWithBuffers(NewUserConfig("0,Long,0,,80,Number,%d,0,0,0"), 9)
+        Assert.Equal(Drawing.Color.Blue, container.lblBufferNbr.ForeColor)
+        Assert.True(container.addBuffer("tenth"))
+        Assert.Equal(Drawing.Color.Red, container.lblBufferNbr.ForeColor)
+        Assert.False(container.addBuffer("eleventh"))
+        Assert.Equal(10, container.BufferNumber)
+    End Sub
+
+    <Fact>
+    Public Sub FilterHidesTheRowsThatDoNotMatch()
+        Dim cfg As NGTraceConfig = NewUserConfig("0,Long,0,,80,Number,%d,0,0,0", "1,Long,0,,80,State,%d,0,0,0")
+        Dim container As New NGTrace2.frmContainer
+        container.Show()
+        container.setConfig(cfg)
+        container.addBuffer("filter")
+        container.newMessage(cfg, "Started")
+        container.newData(cfg, New List(Of Integer) From {1, 5, 2, 7, 3, 5})
+        Dim dataGrid As frmDataGrid = CType(container.TabDataGrid.Controls(0), frmDataGrid)
+        dataGrid.cmbFilterCol.SelectedItem = "State"
+        dataGrid.txbFilterText.Text = "5"
+
+        dataGrid.btnFilterApply.PerformClick()
+        Assert.True(dataGrid.FilterActive)
+        Assert.Equal("Hiding 1 rows", dataGrid.lblFilterState.Text)
+        Assert.Equal({True, False, True}, {1, 2, 3}.Select(Function(i) dataGrid.dgvValues.Rows(i).Visible))
+
+        dataGrid.btnFilterApply.PerformClick()
+        Assert.False(dataGrid.FilterActive)
+        Assert.True(dataGrid.dgvValues.Rows(2).Visible)
+    End Sub
+
+    <Fact>
+    Public Sub CellInformationUsesTheSizeOfTheFirstColumn()
+        Dim cfg As NGTraceConfig = NewUserConfig("0,Word,0,,80,Level,%d,0,0,0", "1,Long,0,,80,Count,%d,0,0,0")
+        Dim buffer As New DataBuffer(2, Now, "test")
+        buffer.SetConfig(cfg)
+        ' Table column 3 is the first value column.
+        Assert.Equal(ValueSizes.Word, buffer.getValueSize(3))
+        Assert.Equal(ValueSizes.DWord, buffer.getValueSize(4))
+    End Sub
+
+    <Fact>
+    Public Sub PcdCommandsAddAndClearBuffers()
+        Dim memory() As String = {"STATUS RUN", StartRegister, "DB 4000 SIZE 36", "DB 4000 = 'NGT2' 'BOIL' 1 36 0 0 0 10 0"}
+        Global.NGTrace2.My.MyProject.Forms.frmControl = Nothing
+        Dim frm As frmControl = Global.NGTrace2.My.MyProject.Forms.frmControl
+        Dim sMemory As String = UsePcd(memory)
+        frm.Show()
+        frm.btnConnect.PerformClick()
+        Assert.Equal(1, frm.ActiveContainer.BufferNumber)
+
+        ' 2 adds a buffer, 3 keeps the first and adds one, 1 clears all and adds one.
+        For Each command As Integer() In {({2, 2}), ({2, 3}), ({3, 2}), ({1, 1})}
+            File.AppendAllText(sMemory, "DB 4000 8 = " & command(0) & vbLf)
+            Dim waited As Integer = 0
+            While File.ReadAllLines(sMemory).Last <> "DB 4000 8 = 0" And waited < 5000
+                Application.DoEvents()
+                Threading.Thread.Sleep(50)
+                waited += 50
+            End While
+            Assert.Equal(command(1), frm.ActiveContainer.BufferNumber)
+        Next
+        frm.btnConnect.PerformClick()
+        frm.Close()
+    End Sub
+
+End Class
