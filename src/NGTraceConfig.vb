@@ -1211,8 +1211,8 @@ Public Class NGTraceConfig
 
     ''' <summary>
     ''' Example: template "Trace.xlsx" with ExportIndexed set gives "Trace_yyyy-MM-dd_HHmmss.xlsx"
-    ''' on the Desktop, filled with the current time. An empty template falls back to
-    ''' "NGTrace2.xlsx". Relative names are placed on the Desktop.
+    ''' on the Desktop, filled with the current time; an indexed name stays in the template's folder.
+    ''' An empty template falls back to "NGTrace2.xlsx". Relative names are placed on the Desktop.
     ''' </summary>
     Friend Function getExportFileName() As String
 
@@ -1232,7 +1232,7 @@ Public Class NGTraceConfig
                 ' The time has seconds resolution, so two exports in the same second get the same
                 ' name.
                 sIndFile = sIndFile & "_" & Format(Now, "yyyy-MM-dd_HHmmss")
-                sFile = sIndFile & sExt
+                sFile = Path.Combine(Path.GetDirectoryName(sTemplate), sIndFile & sExt)
             End If
 
             If Not Path.IsPathRooted(sFile) Then sFile = IO.Path.Combine(My.Computer.FileSystem.SpecialDirectories.Desktop, sFile)

@@ -35,11 +35,15 @@ Module TestFiles
     End Function
 
     ''' <summary>
-    ''' A user buffer on R 100 with the given column lines, enabled as the program enables it.
+    ''' A new user buffer file's configuration on R 100 with the given column lines, enabled as the
+    ''' program enables it.
     ''' </summary>
     Friend Function NewUserConfig(ParamArray columnLines() As String) As NGTraceConfig
         Dim cfg As New NGTraceConfig
-        cfg.Buffer = New BufferConfig(BufferTypes.User)
+        Dim sFile As String = Path.Combine(NewTempDir(), "User.ngtr")
+        cfg.initConfigFile(BufferTypes.User, sFile, False, New PCDMedia)
+        cfg.ReadConfig(sFile)
+        cfg.Buffer.BufferAddressInConfig = False
         cfg.Buffer.StartMedia = New PCDMedia("R 100")
         For Each sLine As String In columnLines
             Dim col As New BufferColumnConfig(cfg.Buffer.Columns.Count)
@@ -90,6 +94,29 @@ Module TestPcd
         Assert.True(gate.OpenPG5())
         gate.UpdateRecorLenght(cfg.Buffer.RecordLength)
         Return gate
+    End Function
+
+End Module
+
+Module TestWorkbook
+
+    ''' <summary>
+    ''' The cell texts of every sheet of an .xlsx file: sheet name, then cell reference to text.
+    ''' </summary>
+    Friend Function ReadWorkbook(ByVal sFile As String) As Dictionary(Of String, Dictionary(Of String, String))
+        Dim book As New Dictionary(Of String, Dictionary(Of String, String))
+        Using doc = DocumentFormat.OpenXml.Packaging.SpreadsheetDocument.Open(sFile, False)
+            Dim bookPart = doc.WorkbookPart
+            For Each sheet As DocumentFormat.OpenXml.Spreadsheet.Sheet In bookPart.Workbook.Sheets
+                Dim cells As New Dictionary(Of String, String)
+                Dim part = CType(bookPart.GetPartById(sheet.Id), DocumentFormat.OpenXml.Packaging.WorksheetPart)
+                For Each cell As DocumentFormat.OpenXml.Spreadsheet.Cell In part.Worksheet.Descendants(Of DocumentFormat.OpenXml.Spreadsheet.Cell)()
+                    cells(cell.CellReference) = cell.InnerText
+                Next
+                book.Add(sheet.Name, cells)
+            Next
+        End Using
+        Return book
     End Function
 
 End Module
