@@ -7,6 +7,9 @@ dotnet build tests/NGTrace2.Tests -nologo -v q -clp:ErrorsOnly
 apps="stubs/PG5/PG5 V2.1.100"
 mkdir -p "$apps" stubs/PG5/Libs
 gcc -shared -fPIC -O2 -o "$apps/ScommDll52.dll" stubs/pcd/pcd.c
+# The help file, beside NGTrace2.exe.
+(cd src/Help && chmcmd NGTrace2.hhp > /dev/null)
+mv src/Help/NGTrace2.chm src/bin/Debug/net48/
 if [ "$1" = "test" ]; then
     export LD_LIBRARY_PATH="$PWD/$apps" MONO_IOMAP=all
     packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')

@@ -1,9 +1,9 @@
 #!/bin/bash
 # Stand-in for the host's part of a start, what the PG5 installation provides on Windows: PG5's
 # public folder with PG5Global.ini (AppsDir with the communication library stand-in built by
-# build.sh, LibsDir for the buffer description files), the environment Mono needs, and the PG5
-# entry of BaseSettings when it has none. Then it starts NGTrace2.exe in the PG5 program folder,
-# with the arguments given (paths in them must be absolute).
+# build.sh, LibsDir for the buffer description files), the environment Mono needs (with the help
+# viewer), and the PG5 entry of BaseSettings when it has none. Then it starts NGTrace2.exe in the
+# PG5 program folder, with the arguments given (paths in them must be absolute).
 set -e
 repo="$(cd "$(dirname "$0")/.." && pwd -P)"
 pg5="$repo/stubs/PG5"
@@ -24,6 +24,6 @@ if ! grep -qi '^PG5=' "$base" 2>/dev/null; then
     fi
 fi
 
-export LD_LIBRARY_PATH="$apps" MONO_IOMAP=all
+export LD_LIBRARY_PATH="$apps" MONO_IOMAP=all MONO_HELP_VIEWER="$repo/stubs/helpviewer.sh"
 cd "$apps"
 exec mono "$repo/src/bin/Debug/net48/NGTrace2.exe" "$@"
