@@ -76,15 +76,14 @@ Public Class frmBufferConfiguration
 
     Private Sub btnSave_Click(sender As System.Object, e As System.EventArgs) Handles btnSave.Click
         Try
-            Dim startMedia As PCDMedia = Nothing
-            Dim recordEnable, recordCmd, clearCmd, serialNr, ngtrCmd, editDataReg As PCDMedia
-            recordEnable = Nothing : recordCmd = Nothing : clearCmd = Nothing : serialNr = Nothing : ngtrCmd = Nothing : editDataReg = Nothing
+            Dim startMedia As PCDMedia = Nothing, recordEnable As PCDMedia = Nothing, recordCmd As PCDMedia = Nothing, clearCmd As PCDMedia = Nothing
+            Dim serialNr As PCDMedia = Nothing, ngtrCmd As PCDMedia = Nothing, editDataReg As PCDMedia = Nothing
             If Not _Config.Buffer.BufferAddressInConfig Then
                 If Not readAddress(txbStartReg, "Start register", startMedia) Then Return
             End If
-            If Not (readAddress(txbRecordEnable, "Record enable", recordEnable) And readAddress(txbRecordCommand, "Record command", recordCmd) And
-                    readAddress(txbClearBuf, "Clear buffer", clearCmd) And readAddress(txbSerialNr, "Serial number", serialNr) And
-                    readAddress(txbCloseNgt, "Close NG-Trace", ngtrCmd) And readAddress(txbEditDataReg, "Edit data register", editDataReg)) Then Return
+            If Not (readAddress(txbRecordEnable, "Record enable", recordEnable) AndAlso readAddress(txbRecordCommand, "Record command", recordCmd) AndAlso
+                    readAddress(txbClearBuf, "Clear buffer", clearCmd) AndAlso readAddress(txbSerialNr, "Serial number", serialNr) AndAlso
+                    readAddress(txbCloseNgt, "Close NG-Trace", ngtrCmd) AndAlso readAddress(txbEditDataReg, "Edit data register", editDataReg)) Then Return
 
             ' Every column line is checked before anything is changed.
             Dim columns As New List(Of BufferColumnConfig)
