@@ -8,7 +8,7 @@ apps="stubs/PG5/PG5 V2.1.100"
 mkdir -p "$apps" stubs/PG5/Libs
 gcc -shared -fPIC -O2 -o "$apps/ScommDll52.dll" stubs/pcd/pcd.c
 # The help file, beside NGTrace2.exe.
-(cd src/Help && chmcmd NGTrace2.hhp > /dev/null)
+(cd src/Help && chmcmd NGTrace2.hhp > /dev/null 2>&1)
 mv src/Help/NGTrace2.chm src/bin/Debug/net48/
 if [ "$1" = "test" ]; then
     export LD_LIBRARY_PATH="$PWD/$apps" MONO_IOMAP=all
