@@ -82,22 +82,14 @@ Public Class BufferJobTests
     <Fact>
     Public Sub PcdCommandsAddAndClearBuffers()
         Dim memory() As String = {"STATUS RUN", StartRegister, "DB 4000 SIZE 36", "DB 4000 = 'NGT2' 'BOIL' 1 36 0 0 0 10 0"}
-        Global.NGTrace2.My.MyProject.Forms.frmControl = Nothing
-        Dim frm As frmControl = Global.NGTrace2.My.MyProject.Forms.frmControl
-        Dim sMemory As String = UsePcd(memory)
-        frm.Show()
-        frm.btnConnect.PerformClick()
+        Dim frm As frmControl = ConnectMainForm(memory)
+        Dim sMemory As String = Environment.GetEnvironmentVariable("NGTRACE_PCD_MEMORY")
         Assert.Equal(1, frm.ActiveContainer.BufferNumber)
 
         ' 2 adds a buffer, 3 keeps the first and adds one, 1 clears all and adds one.
         For Each command As Integer() In {({2, 2}), ({2, 3}), ({3, 2}), ({1, 1})}
             File.AppendAllText(sMemory, "DB 4000 8 = " & command(0) & vbLf)
-            Dim waited As Integer = 0
-            While File.ReadAllLines(sMemory).Last <> "DB 4000 8 = 0" And waited < 5000
-                Application.DoEvents()
-                Threading.Thread.Sleep(50)
-                waited += 50
-            End While
+            WaitFor(Function() File.ReadAllLines(sMemory).Last = "DB 4000 8 = 0")
             Assert.Equal(command(1), frm.ActiveContainer.BufferNumber)
         Next
         frm.btnConnect.PerformClick()

@@ -69,20 +69,11 @@ Public Class PcdTests
 
     <Fact>
     Public Sub ConnectAndStartPutTheDecodedRecordsIntoTheBuffer()
-        Global.NGTrace2.My.MyProject.Forms.frmControl = Nothing
-        Dim frm As frmControl = Global.NGTrace2.My.MyProject.Forms.frmControl
-        UsePcd(Memory)
-        frm.Show()
-        frm.btnConnect.PerformClick()
+        Dim frm As frmControl = ConnectMainForm(Memory)
         Assert.Equal("Disconnect", frm.btnConnect.Text)
 
         Dim grid As DataGridView = CType(frm.ActiveContainer.TabDataGrid.Controls(0), frmDataGrid).dgvValues
-        Dim waited As Integer = 0
-        While grid.Rows.Count < 3 And waited < 5000
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-            waited += 50
-        End While
+        WaitFor(Function() grid.Rows.Count >= 3)
 
         ' The message row of the start, then records 0 and 1 of the ring, temperature in tenths.
         Assert.Equal(3, grid.Rows.Count)
@@ -90,6 +81,21 @@ Public Class PcdTests
         Assert.Equal("21", grid.Rows(2).Cells("Pressure").Value)
         frm.btnConnect.PerformClick()
         Assert.Equal("Connect", frm.btnConnect.Text)
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub EditOnlineReadsAndWritesTheRegister()
+        Dim frm As frmControl = ConnectMainForm(Memory.Concat({"R 110 = 7"}).ToArray)
+        Dim editor As New frmEditOnline(New PCDMedia("R 110"))
+        editor.Show()
+        WaitFor(Function() editor.txbOnlineValue.Text = "7")
+        Assert.Equal("7", editor.txbOnlineValue.Text)
+
+        editor.txbNewValue.Text = "42"
+        editor.btnWrite.PerformClick()
+        Assert.Equal("R 110 = 42", File.ReadAllLines(Environment.GetEnvironmentVariable("NGTRACE_PCD_MEMORY")).Last)
+        editor.Close()
         frm.Close()
     End Sub
 

@@ -87,6 +87,30 @@ Module TestPcd
         Return sMemory
     End Function
 
+    ''' <summary>
+    ''' A new main form on the emulated PCD, connected and tracing as the Connect button does it.
+    ''' </summary>
+    Friend Function ConnectMainForm(ParamArray memory() As String) As frmControl
+        Global.NGTrace2.My.MyProject.Forms.frmControl = Nothing
+        Dim frm As frmControl = Global.NGTrace2.My.MyProject.Forms.frmControl
+        UsePcd(memory)
+        frm.Show()
+        frm.btnConnect.PerformClick()
+        Return frm
+    End Function
+
+    ''' <summary>
+    ''' Lets the forms and their timers run until the condition holds, five seconds at the most.
+    ''' </summary>
+    Friend Sub WaitFor(ByVal condition As Func(Of Boolean))
+        Dim waited As Integer = 0
+        While Not condition() And waited < 5000
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+            waited += 50
+        End While
+    End Sub
+
     Friend Function OpenGateway(ByVal cfg As NGTraceConfig) As PG5Gateway
         cfg.ReadConfig(SettingFileName)
         cfg.setActiveBuffer(BufferTypes.User)
