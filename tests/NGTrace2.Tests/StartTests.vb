@@ -44,6 +44,7 @@ Public Class StartTests
             frm.Close()
         Finally
             IsPG5AddOn = False
+            WriteIniFile(BaseSettingsFileName, "General", "LicenseKey", "")
             File.Delete(sDevice)
             File.Delete(sProject)
         End Try
