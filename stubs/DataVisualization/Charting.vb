@@ -8,7 +8,6 @@ Imports System.ComponentModel
 Namespace System.Windows.Forms.DataVisualization.Charting
 
     Public Enum SeriesChartType
-        Point = 0
         Line = 3
     End Enum
 
