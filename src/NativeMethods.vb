@@ -431,7 +431,7 @@ Public Class NativeMethods
                 'The PCD/LinkName file, ie PCD.5hw to be able to retrieve the correct 
                 'NG01.5hw or NG04.5hw GoOnline link
                 Dim sAppDir As String = System.IO.Path.GetDirectoryName(sIniFile)
-                Dim sAppDir2() As String = sAppDir.Split("\")
+                Dim sAppDir2() As String = sAppDir.Split("\"c, "/"c)
                 Dim sAppName As String = sAppDir2(sAppDir2.Length - 1)
 
                 Dim iniFolder2 As String = System.IO.Path.GetDirectoryName(sIniFile)

@@ -7,7 +7,7 @@
  * The PCD's memory is a plain text file named by the environment variable NGTRACE_PCD_MEMORY
  * (format in README.md). It is loaded at connect and read again whenever it has changed; register
  * and data block writes, Run and Restart are appended to it. Every value read comes from it.
- * Built twice by build.sh, as ScommDll52.dll and Sload52.dll.
+ * Built once by build.sh, as ScommDll52.dll; src/App.config maps Sload52.dll's entry to it.
  */
 #include <ctype.h>
 #include <stdint.h>
@@ -184,9 +184,19 @@ static int ready(int conn) { return conn == 1 && connected && refresh(); }
 
 /* ---- channel setup in ini files ---- */
 
+/* Opens an ini file as the Windows file API does, taking a backslash as a folder separator. */
+static FILE *open_ini(const char *file, const char *mode)
+{
+    char path[1024];
+    snprintf(path, sizeof path, "%s", file);
+    for (char *c = path; *c; c++)
+        if (*c == '\\') *c = '/';
+    return fopen(path, mode);
+}
+
 static int ini_get(const char *file, const char *section, const char *key, char *value, int size)
 {
-    FILE *f = fopen(file, "r");
+    FILE *f = open_ini(file, "r");
     if (!f) return 0;
     char line[1024];
     int in_section = 0, found = 0;
@@ -219,7 +229,7 @@ static int ini_set(const char *file, const char *section, const char *key, const
 {
     char *text = NULL, *out;
     long len = 0;
-    FILE *f = fopen(file, "rb");
+    FILE *f = open_ini(file, "rb");
     if (f) {
         fseek(f, 0, SEEK_END);
         len = ftell(f);
@@ -258,7 +268,7 @@ static int ini_set(const char *file, const char *section, const char *key, const
         if (!seen_section) o += sprintf(out + o, "[%s]\n", section);
         o += sprintf(out + o, "%s=%s\n", key, value);
     }
-    f = fopen(file, "wb");
+    f = open_ini(file, "wb");
     if (f) { fwrite(out, 1, o, f); fclose(f); }
     free(text);
     free(out);
@@ -299,7 +309,8 @@ int PcdRdChanSetupFromIniEx(const char *channelIniFile, const char *iniFile, con
 
 int PcdWrChanSetupToIni(const char *iniFile, const char *section, tagPCDOPENDATA *d)
 {
-    if (!iniFile || !iniFile[0]) return PCD_BADFILE;
+    /* An empty file name writes nothing. */
+    if (!iniFile || !iniFile[0]) return PCD_OK;
     char n[16][16];
     const char *keys[] = { "Channel", "DeviceName", "PhoneNumber", "Location", "Station", "FdlStation", "AutoStation",
                            "CPU", "Retry", "DontClose", "PguMode", "CountryCode", "AreaCode", "UseDialing" };

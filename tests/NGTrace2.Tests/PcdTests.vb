@@ -85,6 +85,30 @@ Public Class PcdTests
     End Sub
 
     <Fact>
+    Public Sub AddOnConnectTakesTheOnlineSettingsOfTheDevice()
+        Global.NGTrace2.My.MyProject.Forms.frmControl = Nothing
+        Dim frm As frmControl = Global.NGTrace2.My.MyProject.Forms.frmControl
+        UsePcd(Memory)
+        ' In add-on mode the settings file's own [GoOnline] keys are not read: the device folder's
+        ' <device>.5hw holds the connection.
+        Dim sDevice As String = Path.GetDirectoryName(SettingFileName)
+        File.WriteAllLines(Path.Combine(sDevice, Path.GetFileName(sDevice) & ".5hw"), {"[GoOnline]", "Channel=SOCKET", "DeviceName=127.0.0.1", "AutoStation=1"})
+        IsPG5AddOn = True
+        Try
+            frm.Show()
+            frm.btnConnect.PerformClick()
+            Dim grid As DataGridView = CType(frm.ActiveContainer.TabDataGrid.Controls(0), frmDataGrid).dgvValues
+            WaitFor(Function() grid.Rows.Count >= 3)
+            Assert.Equal(3, grid.Rows.Count)
+            frm.btnConnect.PerformClick()
+            Assert.Equal("Connect", frm.btnConnect.Text)
+            frm.Close()
+        Finally
+            IsPG5AddOn = False
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EditOnlineReadsAndWritesTheRegister()
         Dim frm As frmControl = ConnectMainForm(Memory.Concat({"R 110 = 7"}).ToArray)
         Dim editor As New frmEditOnline(New PCDMedia("R 110"))
