@@ -17,20 +17,27 @@ Public Class frmXYChart
                 .AxisY.Title = Config.Buffer.GraphY1Label
                 .AxisY2.Title = Config.Buffer.GraphY2Label
 
-                ' The view settings override the buffer configuration's ranges.
-                If Config.ViewSettings.GraphY1Override = 1 Then
-                    .AxisY.Minimum = Config.ViewSettings.GraphY1Min
-                    .AxisY.Maximum = Config.ViewSettings.GraphY1Max
-                Else
-                    .AxisY.Minimum = Config.Buffer.GraphY1Min
-                    .AxisY.Maximum = Config.Buffer.GraphY1Max
+                ' The view settings override the buffer configuration's ranges. They set a Y range
+                ' only on an empty chart (the first buffer, or after clearXYGraph reset the axes) or
+                ' when they force that axis; otherwise the range stays as the records widened it.
+                Dim bEmpty As Boolean = XYChart.Series.Count = 0
+                If bEmpty Or (Config.ViewSettings.GraphY1Override = 1 And Config.ViewSettings.GraphY1Forced = 1) Then
+                    If Config.ViewSettings.GraphY1Override = 1 Then
+                        .AxisY.Minimum = Config.ViewSettings.GraphY1Min
+                        .AxisY.Maximum = Config.ViewSettings.GraphY1Max
+                    Else
+                        .AxisY.Minimum = Config.Buffer.GraphY1Min
+                        .AxisY.Maximum = Config.Buffer.GraphY1Max
+                    End If
                 End If
-                If Config.ViewSettings.GraphY2Override = 1 Then
-                    .AxisY2.Minimum = Config.ViewSettings.GraphY2Min
-                    .AxisY2.Maximum = Config.ViewSettings.GraphY2Max
-                Else
-                    .AxisY2.Minimum = Config.Buffer.GraphY2Min
-                    .AxisY2.Maximum = Config.Buffer.GraphY2Max
+                If bEmpty Or (Config.ViewSettings.GraphY2Override = 1 And Config.ViewSettings.GraphY2Forced = 1) Then
+                    If Config.ViewSettings.GraphY2Override = 1 Then
+                        .AxisY2.Minimum = Config.ViewSettings.GraphY2Min
+                        .AxisY2.Maximum = Config.ViewSettings.GraphY2Max
+                    Else
+                        .AxisY2.Minimum = Config.Buffer.GraphY2Min
+                        .AxisY2.Maximum = Config.Buffer.GraphY2Max
+                    End If
                 End If
             End With
 

@@ -56,4 +56,18 @@ Public Class XYChartTests
         container.Close()
     End Sub
 
+    <Fact>
+    Public Sub NewBufferKeepsTheWidenedYRanges()
+        Dim cfg As NGTraceConfig = GraphConfig()
+        Dim container As NGTrace2.frmContainer = NewContainer(cfg)
+        container.addBuffer("first")
+        container.newData(cfg, New List(Of Integer) From {-30, 1234, 5, 1})
+        Assert.True(container.addBuffer("second"))
+
+        Dim chart As Chart = ChartOf(container)
+        Assert.Equal(-30, chart.ChartAreas(0).AxisY.Minimum)
+        Assert.Equal(2000, chart.ChartAreas(0).AxisY2.Maximum)
+        container.Close()
+    End Sub
+
 End Class
