@@ -43,11 +43,14 @@ Public Class frmBufferConfiguration
                 txbGraphY2Label.Text = .GraphY2Label
                 txbGraphY2Max.Text = .GraphY2Max
 
-                Dim lines As New List(Of String)
-                For Each col As BufferColumnConfig In .Columns
-                    lines.Add(_Config.createColumn(col))
-                Next
-                txbColumns.Lines = lines.ToArray
+                ' A standard buffer's columns come from its description file: not shown here.
+                If .Type <> BufferTypes.Standard Then
+                    Dim lines As New List(Of String)
+                    For Each col As BufferColumnConfig In .Columns
+                        lines.Add(_Config.createColumn(col))
+                    Next
+                    txbColumns.Lines = lines.ToArray
+                End If
             End With
         Catch ex As Exception
             newLogEvent(Now, EventSeverity.ERRO, "frmBufferConfiguration_Load error: " & ex.Message)
@@ -59,32 +62,12 @@ Public Class frmBufferConfiguration
         Return media.FullAddress
     End Function
 
-    ''' <summary>
-    ''' Reads an address box into media; an empty box gives an undefined address. False, with a
-    ''' message, when the text is not a PCD address.
-    ''' </summary>
-    Private Function readAddress(ByVal txb As TextBox, ByVal sName As String, ByRef media As PCDMedia) As Boolean
-        media = New PCDMedia(txb.Text.Trim)
-        If txb.Text.Trim.Length = 0 Or (media.Media <> PCDMediaType.Undefined And media.Address >= 0) Then Return True
-        MessageBox.Show(sName & ": '" & txb.Text & "' is not a valid PCD address!", DisplayName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-        Return False
-    End Function
-
     Private Sub btnCancel_Click(sender As System.Object, e As System.EventArgs) Handles btnCancel.Click
         Me.Close()
     End Sub
 
     Private Sub btnSave_Click(sender As System.Object, e As System.EventArgs) Handles btnSave.Click
         Try
-            Dim startMedia As PCDMedia = Nothing, recordEnable As PCDMedia = Nothing, recordCmd As PCDMedia = Nothing, clearCmd As PCDMedia = Nothing
-            Dim serialNr As PCDMedia = Nothing, ngtrCmd As PCDMedia = Nothing, editDataReg As PCDMedia = Nothing
-            If Not _Config.Buffer.BufferAddressInConfig Then
-                If Not readAddress(txbStartReg, "Start register", startMedia) Then Return
-            End If
-            If Not (readAddress(txbRecordEnable, "Record enable", recordEnable) AndAlso readAddress(txbRecordCommand, "Record command", recordCmd) AndAlso
-                    readAddress(txbClearBuf, "Clear buffer", clearCmd) AndAlso readAddress(txbSerialNr, "Serial number", serialNr) AndAlso
-                    readAddress(txbCloseNgt, "Close NG-Trace", ngtrCmd) AndAlso readAddress(txbEditDataReg, "Edit data register", editDataReg)) Then Return
-
             ' Every column line is checked before anything is changed.
             Dim columns As New List(Of BufferColumnConfig)
             For Each sLine As String In txbColumns.Lines
@@ -104,25 +87,27 @@ Public Class frmBufferConfiguration
                 If .BufferAddressInConfig Then
                     .BufferDBSymbol = txbStartReg.Text.Trim
                 Else
-                    .StartMedia = startMedia
+                    .StartMedia = New PCDMedia(txbStartReg.Text.Trim)
                 End If
                 .RecordIntervalMS = Val(txbRecordInterval.Text)
                 .RecordDelta = Val(txbRecordChange.Text)
                 .RecordMemory = cmbRecordMemory.SelectedIndex
                 .RecordLength = Val(txbRecordLength.Text)
                 .RecordNumber = Val(txbRecordNumber.Text)
-                .AddrRecordEnable = recordEnable
-                .AddrRecordCmd = recordCmd
-                .AddrClearCommand = clearCmd
-                .AddrSerialNumer = serialNr
-                .AddrNGTRCommand = ngtrCmd
-                .AddrEditDataReg = editDataReg
+                ' The address boxes are read as the settings file is, with no refusal.
+                .AddrRecordEnable = New PCDMedia(txbRecordEnable.Text.Trim)
+                .AddrRecordCmd = New PCDMedia(txbRecordCommand.Text.Trim)
+                .AddrClearCommand = New PCDMedia(txbClearBuf.Text.Trim)
+                .AddrSerialNumer = New PCDMedia(txbSerialNr.Text.Trim)
+                .AddrNGTRCommand = New PCDMedia(txbCloseNgt.Text.Trim)
+                .AddrEditDataReg = New PCDMedia(txbEditDataReg.Text.Trim)
                 .GraphXLabel = txbGraphXLabel.Text
                 .GraphY1Label = txbGraphY1Label.Text
                 .GraphY1Max = Val(txbGraphY1Max.Text)
                 .GraphY2Label = txbGraphY2Label.Text
                 .GraphY2Max = Val(txbGraphY2Max.Text)
-                .Columns = columns
+                ' A standard buffer keeps the columns of its description file.
+                If .Type <> BufferTypes.Standard Then .Columns = columns
             End With
 
             ' writeConfiguration resets the CONNECTION keys, so the application settings are

@@ -2,11 +2,11 @@ Imports NGTrace2
 
 Public Class BufferConfigurationTests
 
-    Private Function OpenEditor(ByVal type As BufferTypes) As frmBufferConfiguration
+    Private Function OpenEditor(ByVal type As BufferTypes, Optional ByVal cfg As NGTraceConfig = Nothing) As frmBufferConfiguration
         Dim sDir As String = NewTempDir()
         SettingFileName = Path.Combine(sDir, "Buffer.ngtr")
         CompiledFileName = Path.Combine(sDir, "Buffer." & AssembledExt)
-        Dim cfg As New NGTraceConfig
+        If cfg Is Nothing Then cfg = New NGTraceConfig
         cfg.initConfigFile(type, SettingFileName, False, New PCDMedia)
         cfg.ReadConfig(SettingFileName)
         Dim editor As New frmBufferConfiguration(cfg)
@@ -33,20 +33,32 @@ Public Class BufferConfigurationTests
     End Sub
 
     <Fact>
-    Public Sub RefusedColumnLineOrAddressSavesNothing()
+    Public Sub RefusedColumnLineSavesNothingAndAddressesAreTakenAsTheyAre()
         Dim editor As frmBufferConfiguration = OpenEditor(BufferTypes.User)
         Dim before As String = File.ReadAllText(SettingFileName)
         editor.txbColumns.Lines = {"0,Long,0,,80,Temperature,%d,0,1,0", "0,Long,0,Temperature"}
         Dim messages As List(Of String) = CloseDialogsDuring(Sub() editor.btnSave.PerformClick())
         Assert.Single(messages)
-
-        editor.txbColumns.Lines = {"0,Long,0,,80,Temperature,%d,0,1,0"}
-        editor.txbEditDataReg.Text = "Register 5"
-        messages = CloseDialogsDuring(Sub() editor.btnSave.PerformClick())
-        Assert.Single(messages)
-
         Assert.Equal(before, File.ReadAllText(SettingFileName))
         Assert.False(File.Exists(CompiledFileName))
+
+        ' A data block address as the form shows it is saved with no refusal.
+        editor.txbColumns.Lines = {"0,Long,0,,80,Temperature,%d,0,1,0"}
+        editor.txbEditDataReg.Text = "RAM_DB 5"
+        Assert.Empty(CloseDialogsDuring(Sub() editor.btnSave.PerformClick()))
+        Assert.True(File.Exists(CompiledFileName))
+    End Sub
+
+    <Fact>
+    Public Sub SaveKeepsTheColumnsOfAStandardBuffer()
+        Dim cfg As New NGTraceConfig
+        Dim editor As frmBufferConfiguration = OpenEditor(BufferTypes.Standard, cfg)
+        Dim col As New BufferColumnConfig(0) With {.Name = "State", .DisplayTextList = New Dictionary(Of Integer, String) From {{1, "On"}, {2, "Off"}}}
+        cfg.Buffer.Columns = New List(Of BufferColumnConfig) From {col}
+        editor.btnSave.PerformClick()
+
+        Assert.Same(col, Assert.Single(cfg.Buffer.Columns))
+        Assert.Equal(2, col.DisplayTextList.Count)
     End Sub
 
     <Fact>
