@@ -87,6 +87,8 @@ Public Class frmConfiguration
             ClassPG5Version.InitPG5Versions(PG5Versions)
 
             cmbPG5Version.Items.Clear()
+            cmbPG5Version.DisplayMember = "Name"
+            cmbPG5Version.ValueMember = "Version"
             For Each Version As KeyValuePair(Of String, ClassPG5Version) In PG5Versions
                 cmbPG5Version.Items.Add(Version.Value)
 
@@ -96,8 +98,6 @@ Public Class frmConfiguration
                     cmbPG5Version.SelectedIndex = cmbPG5Version.Items.Count - 1
                 End If
             Next
-            cmbPG5Version.DisplayMember = "Name"
-            cmbPG5Version.ValueMember = "Version"
 
         Catch ex As Exception
 

@@ -30,6 +30,29 @@ Public Class SettingsFormTests
     End Sub
 
     <Fact>
+    Public Sub EditSettingsListsAnInstalledPG5AndSavesItsVersion()
+        ' A PG5 installation in the user profile: its PG5Global.ini names the folder of Spm52.exe.
+        Dim sLocalDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "SBC", "PG5_21", "LocalDir")
+        Directory.CreateDirectory(sLocalDir)
+        Dim sAppsDir As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../../stubs/PG5/PG5 V2.1.100")
+        File.WriteAllLines(Path.Combine(sLocalDir, "PG5Global.ini"), {"[Global]", "AppsDir=" & Path.GetFullPath(sAppsDir)})
+        Dim frm As frmControl = Global.NGTrace2.My.MyProject.Forms.frmControl
+        Dim sBefore As String = ReadIniFile(BaseSettingsFileName, "StandAlone", "PG5")
+        Dim cfg As New NGTraceConfig
+        cfg.ReadConfig(NewSettingsFile())
+        Dim form As New frmConfiguration(cfg)
+        CloseDialogsDuring(Sub() form.Show())
+        Try
+            Assert.Equal("PG5 2.1.100", form.cmbPG5Version.GetItemText(Assert.Single(form.cmbPG5Version.Items)))
+            form.cmbPG5Version.SelectedIndex = 0
+            form.btnSave.PerformClick()
+            Assert.Equal("21100", ReadIniFile(BaseSettingsFileName, "StandAlone", "PG5"))
+        Finally
+            WriteIniFile(BaseSettingsFileName, "StandAlone", "PG5", sBefore)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub EditViewWritesTheYAxisLimits()
         ' The main form writes the view settings; it is made before the settings file is chosen,
         ' because it chooses its own at start.
