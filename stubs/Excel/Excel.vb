@@ -150,12 +150,7 @@ Public Class Worksheet
     ''' A text starting with an apostrophe is text, and the apostrophe is not stored. Nothing empties
     ''' the cell.
     ''' </summary>
-    Public Property Cells(RowIndex As Integer, ColumnIndex As Integer) As Object
-        Get
-            Dim value As Object = Nothing
-            Values.TryGetValue(RowIndex * MaxColumns + ColumnIndex, value)
-            Return value
-        End Get
+    Public WriteOnly Property Cells(RowIndex As Integer, ColumnIndex As Integer) As Object
         Set(value As Object)
             If TypeOf value Is String AndAlso CStr(value).StartsWith("'") Then value = CStr(value).Substring(1)
             If value Is Nothing Then
@@ -213,10 +208,7 @@ Public Class Range
     ''' Setting a two-dimensional array fills the range from its first cell; any other value goes
     ''' into every cell of the range.
     ''' </summary>
-    Public Property Value As Object
-        Get
-            Return _Sheet.Cells(_Row, _Column)
-        End Get
+    Public WriteOnly Property Value As Object
         Set(value As Object)
             For r As Integer = 0 To _Rows - 1
                 For c As Integer = 0 To _Columns - 1

@@ -80,6 +80,26 @@ Public Class BufferJobTests
     End Sub
 
     <Fact>
+    Public Sub ImageDrawsTheRecordsShowsThePixelAndSavesAPng()
+        Dim cfg As NGTraceConfig = NewUserConfig("0,Long,0,,80,X,%d,0,0,1", "1,Long,0,,80,Y,%d,0,0,2", "2,Long,0,,80,Hue,%d,0,0,3")
+        Dim container As NGTrace2.frmContainer = ContainerWithBuffers(cfg, 0)
+        container.addBuffer("image")
+        container.newData(cfg, New List(Of Integer) From {10, 20, 0})
+        Dim view As frmImage = CType(container.TabCtrlGraphs.TabPages("TabImage").Controls(0), frmImage)
+        ' Hue 0 is red; the bitmap's rows count down from the top (255 - Y).
+        Assert.Equal(Drawing.Color.Red.ToArgb, CType(view.pbxImage.Image, Drawing.Bitmap).GetPixel(10, 235).ToArgb)
+
+        ' A click on the picture, on the image tab, shows the pixel's position.
+        container.TabCtrlGraphs.SelectTab("TabImage")
+        GetType(Control).GetMethod("InvokeOnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(view, {view.pbxImage, New MouseEventArgs(MouseButtons.Left, 1, 10, 235, 0)})
+        Assert.Equal("X: 10 Y: 235Color: RGB", view.pbxToolTip.GetToolTip(view.pbxImage))
+
+        view.SaveFileDialogImage.FileName = Path.Combine(NewTempDir(), "image.png")
+        Assert.Equal({"Save As"}, CloseDialogsDuring(Sub() view.btnSaveImage.PerformClick(), True))
+        Assert.Equal({137, 80, 78, 71}, File.ReadAllBytes(view.SaveFileDialogImage.FileName).Take(4).Select(Function(b) CInt(b)))
+    End Sub
+
+    <Fact>
     Public Sub PcdCommandsAddAndClearBuffers()
         Dim memory() As String = {"STATUS RUN", StartRegister, "DB 4000 SIZE 36", "DB 4000 = 'NGT2' 'BOIL' 1 36 0 0 0 10 0"}
         Dim frm As frmControl = ConnectMainForm(memory)

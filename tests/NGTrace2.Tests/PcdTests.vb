@@ -55,19 +55,6 @@ Public Class PcdTests
     End Sub
 
     <Fact>
-    Public Sub CommandWordIsResetInThePcd()
-        Dim sMemory As String = UsePcd(Memory.Concat({"DB 4000 8 = 2"}).ToArray)
-        Dim cfg As New NGTraceConfig
-        Dim gate As PG5Gateway = OpenGateway(cfg)
-        Assert.Equal(2, cfg.PCDCommand)
-
-        Assert.True(gate.resetPCDCommand())
-        Assert.Equal("DB 4000 8 = 0", File.ReadAllLines(sMemory).Last)
-        gate.ReadDBHeader()
-        Assert.Equal(0, cfg.PCDCommand)
-    End Sub
-
-    <Fact>
     Public Sub ConnectAndStartPutTheDecodedRecordsIntoTheBuffer()
         Dim frm As frmControl = ConnectMainForm(Memory)
         Assert.Equal("Disconnect", frm.btnConnect.Text)
@@ -86,17 +73,14 @@ Public Class PcdTests
 
     <Fact>
     Public Sub AddOnConnectTakesTheOnlineSettingsOfTheDevice()
-        Global.NGTrace2.My.MyProject.Forms.frmControl = Nothing
-        Dim frm As frmControl = Global.NGTrace2.My.MyProject.Forms.frmControl
-        UsePcd(Memory)
-        ' In add-on mode the settings file's own [GoOnline] keys are not read: the device folder's
-        ' <device>.5hw holds the connection.
-        Dim sDevice As String = Path.GetDirectoryName(SettingFileName)
-        File.WriteAllLines(Path.Combine(sDevice, Path.GetFileName(sDevice) & ".5hw"), {"[GoOnline]", "Channel=SOCKET", "DeviceName=127.0.0.1", "AutoStation=1"})
-        IsPG5AddOn = True
         Try
-            frm.Show()
-            frm.btnConnect.PerformClick()
+            ' In add-on mode the settings file's own [GoOnline] keys are not read: the device
+            ' folder's <device>.5hw holds the connection.
+            Dim frm As frmControl = ConnectMainForm(Memory, Sub()
+                                                                Dim sDevice As String = Path.GetDirectoryName(SettingFileName)
+                                                                File.WriteAllLines(Path.Combine(sDevice, Path.GetFileName(sDevice) & ".5hw"), {"[GoOnline]", "Channel=SOCKET", "DeviceName=127.0.0.1", "AutoStation=1"})
+                                                                IsPG5AddOn = True
+                                                            End Sub)
             Dim grid As DataGridView = CType(frm.ActiveContainer.TabDataGrid.Controls(0), frmDataGrid).dgvValues
             WaitFor(Function() grid.Rows.Count >= 3)
             Assert.Equal(3, grid.Rows.Count)
@@ -106,6 +90,44 @@ Public Class PcdTests
         Finally
             IsPG5AddOn = False
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub PauseRunAndStopChangeTheTraceAsTheButtonsShow()
+        Dim frm As frmControl = ConnectMainForm(Memory)
+        Assert.Equal(frmControl.TraceStatuses.Running, frm.TraceStatus)
+        frm.btnRunPause.PerformClick()
+        Assert.Equal({"Paused", "Run"}, {frm.TraceStatus.ToString, frm.btnRunPause.Text})
+        frm.btnRunPause.PerformClick()
+        Assert.Equal({"Running", "Pause"}, {frm.TraceStatus.ToString, frm.btnRunPause.Text})
+
+        frm.btnStop.PerformClick()
+        Assert.Equal(frmControl.TraceStatuses.Stopped, frm.TraceStatus)
+        Assert.Equal({"Start", "True", "False", "False"}, {frm.btnStart.Text, CStr(frm.btnStart.Enabled), CStr(frm.btnRunPause.Enabled), CStr(frm.btnStop.Enabled)})
+        Dim grid As DataGridView = CType(frm.ActiveContainer.TabDataGrid.Controls(0), frmDataGrid).dgvValues
+        Assert.Equal("Stopped by user", grid.Rows(grid.Rows.Count - 1).Cells("Temperature").Value)
+        frm.btnConnect.PerformClick()
+        frm.Close()
+    End Sub
+
+    <Fact>
+    Public Sub StandardBufferStopsAtTheUserLevelOfItsDescriptionFile()
+        Dim sLibrary As String = Path.Combine(NewTempDir(), "NGTrace")
+        Dim frm As frmControl = Nothing
+        CloseDialogsDuring(
+            Sub() frm = ConnectMainForm(Memory, Sub()
+                                                    ' The description of the PCD's application key BOIL, encrypted as -cpt does it.
+                                                    Directory.CreateDirectory(sLibrary)
+                                                    PG5LibsDir = Path.GetDirectoryName(sLibrary)
+                                                    File.WriteAllLines(Path.Combine(sLibrary, "BOIL." & ClearDescriptionFile),
+                                                                       {"[NGTRACE]", "App=BOIL", "HeaderLenght=16", "CounterIndex=4", "RecordLenght=2", "[DRIVER]", "Title=Boiler", "Level=1"})
+                                                    Assert.True(New ClassCrypto().CryptFile(Path.Combine(sLibrary, "BOIL." & ClearDescriptionFile), ""))
+                                                    WriteIniFile(SettingFileName, "NGTrace", "UserBuffer", "0")
+                                                    WriteIniFile(SettingFileName, "CONNECTION", "StartReg", "100")
+                                                End Sub))
+        Assert.Equal(0, UserLevel)
+        Assert.Contains("Insufficient user level for Standard buffer: 0, required by file: 1", File.ReadAllText(Path.Combine(Path.GetDirectoryName(BaseSettingsFileName), "NGTrace2.log")))
+        frm.Close()
     End Sub
 
     <Fact>

@@ -12,16 +12,17 @@ Module TestFiles
     End Function
 
     ''' <summary>
-    ''' Runs the action while a timer closes every modal dialog it opens; returns their titles.
+    ''' Runs the action while a timer closes every modal dialog it opens, or presses the dialog's
+    ''' accept button when accept is set; returns their titles.
     ''' </summary>
-    Friend Function CloseDialogsDuring(ByVal action As Action) As List(Of String)
+    Friend Function CloseDialogsDuring(ByVal action As Action, Optional ByVal accept As Boolean = False) As List(Of String)
         Dim texts As New List(Of String)
         Dim closer As New Timer With {.Interval = 100}
         AddHandler closer.Tick, Sub()
                                     For Each f As Form In Application.OpenForms.Cast(Of Form).ToList
                                         If f.Modal Then
                                             texts.Add(f.Text)
-                                            f.Close()
+                                            If accept Then f.AcceptButton.PerformClick() Else f.Close()
                                         End If
                                     Next
                                 End Sub
@@ -89,11 +90,13 @@ Module TestPcd
 
     ''' <summary>
     ''' A new main form on the emulated PCD, connected and tracing as the Connect button does it.
+    ''' prepare runs after the main form chose its own files, before it is shown.
     ''' </summary>
-    Friend Function ConnectMainForm(ParamArray memory() As String) As frmControl
+    Friend Function ConnectMainForm(ByVal memory() As String, Optional ByVal prepare As Action = Nothing) As frmControl
         Global.NGTrace2.My.MyProject.Forms.frmControl = Nothing
         Dim frm As frmControl = Global.NGTrace2.My.MyProject.Forms.frmControl
         UsePcd(memory)
+        If prepare IsNot Nothing Then prepare()
         frm.Show()
         frm.btnConnect.PerformClick()
         Return frm
