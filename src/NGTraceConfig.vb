@@ -1211,8 +1211,9 @@ Public Class NGTraceConfig
 
     ''' <summary>
     ''' Example: template "Trace.xlsx" with ExportIndexed set gives "Trace_yyyy-MM-dd_HHmmss.xlsx"
-    ''' on the Desktop, filled with the current time; an indexed name stays in the template's folder.
-    ''' An empty template falls back to "NGTrace2.xlsx". Relative names are placed on the Desktop.
+    ''' on the Desktop, filled with the current time. An indexed name stays in the template's folder,
+    ''' so "/data/Trace.xlsx" gives "/data/Trace_yyyy-MM-dd_HHmmss.xlsx". An empty template falls
+    ''' back to "NGTrace2.xlsx". Relative names are placed on the Desktop.
     ''' </summary>
     Friend Function getExportFileName() As String
 
