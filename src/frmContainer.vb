@@ -272,8 +272,9 @@ Public Class frmContainer
             If IsNothing(fXYChart) Then Return
 
             dBuffer = _BufferList.Item(BufferIndex)
-            'for each row in the table, add a new point to the graph
+            'for each row in the table, add a new point to the graph; message rows (Integer.MinValue in the raw table) are not drawn
             For Each row In dBuffer.Table.Rows
+                If dBuffer.getRawValue(3, dBuffer.Table.Rows.IndexOf(row)) = Integer.MinValue Then Continue For
 
                 'for each column (except the first one), add a new point to its corresponding series (identified by ColumnName_BufferIndex)
                 i = 0
@@ -491,8 +492,9 @@ Public Class frmContainer
             If IsNothing(fImage) Then Return
 
             dBuffer = _BufferList.Item(BufferIndex)
-            'for each row in the table, add a new point to the graph
+            'for each row in the table, add a new point to the graph; message rows (Integer.MinValue in the raw table) are not drawn
             For Each row In dBuffer.Table.Rows
+                If dBuffer.getRawValue(3, dBuffer.Table.Rows.IndexOf(row)) = Integer.MinValue Then Continue For
 
                 'for each column (except the first one), add a new point to its corresponding series (identified by ColumnName_BufferIndex)
                 i = 0

@@ -37,6 +37,23 @@ Public Class BufferJobTests
     End Sub
 
     <Fact>
+    Public Sub ClearRedrawsTheKeptBufferPassingOverItsMessageRow()
+        ' Temp on Y1 and image X, Time on X and image Y, Valve on Y2 and image hue.
+        Dim cfg As NGTraceConfig = NewUserConfig("0,Long,0,,80,Temp,%d,0,1,1", "1,Long,0,,80,Time,%d,0,3,2", "2,Long,0,,80,Valve,%d,0,2,3")
+        Dim container As NGTrace2.frmContainer = ContainerWithBuffers(cfg, 0)
+        container.addBuffer("first")
+        container.newMessage(cfg, "Started by user")
+        container.newData(cfg, New List(Of Integer) From {125, 4, 0, 131, 5, 20})
+        container.addBuffer("second")
+        Assert.True(container.clearBuffers(0))
+
+        Dim chart = CType(container.TabXYGraph.Controls(0), frmXYChart).XYChart
+        Assert.Equal({2, 2}, {"Temp_0", "Valve_0"}.Select(Function(s) chart.Series(s).Points.Count))
+        Dim view As frmImage = CType(container.TabCtrlGraphs.TabPages("TabImage").Controls(0), frmImage)
+        Assert.Equal(Drawing.Color.Red.ToArgb, CType(view.pbxImage.Image, Drawing.Bitmap).GetPixel(125, 251).ToArgb)
+    End Sub
+
+    <Fact>
     Public Sub EleventhBufferIsRefusedAndTheCountTurnsRed()
         Dim container As NGTrace2.frmContainer = ContainerWithBuffers(NewUserConfig("0,Long,0,,80,Number,%d,0,0,0"), 9)
         Assert.Equal(Drawing.Color.Blue, container.lblBufferNbr.ForeColor)
