@@ -1275,9 +1275,9 @@ Public Class DataBuffer
                 For Each row As DataRow In _DataTable.Rows
                     ' Selects rows whose X value lies in (iX - 5, iX], newest X first, so
                     ' derRows(0) is the closest at or below iX. With iX = 100, X values 96 to 100
-                    ' match. The backquotes allow column names with spaces or symbols in the
-                    ' filter.
-                    Dim derRows As DataRow() = _DataTable.Select("`" & _XColName & "` <= " & iX & " AND `" & _XColName & "` > " & iX - 5 & "", _XColName & " DESC")
+                    ' match. The X texts are compared as numbers; message rows (Integer.MinValue in
+                    ' the raw table) are passed over.
+                    Dim derRows As DataRow() = _DataTable.Rows.Cast(Of DataRow).Where(Function(r, n) getRawValue(3, n) <> Integer.MinValue AndAlso CDec(r(_XColName)) <= iX AndAlso CDec(r(_XColName)) > iX - 5).OrderByDescending(Function(r) CDec(r(_XColName))).ToArray
                     If derRows.Length > 0 Then
 
                         'Return Data Row found as table (incl. structure & first row)

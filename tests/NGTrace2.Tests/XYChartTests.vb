@@ -70,4 +70,18 @@ Public Class XYChartTests
         container.Close()
     End Sub
 
+    <Fact>
+    Public Sub ValuesAtAClickedXComeFromTheClosestRowAtOrBelowIt()
+        Dim cfg As NGTraceConfig = NewUserConfig("0,Long,0,,80,Time,%d,0,3,0", "1,Long,0,,80,Temp,%d,0,1,0")
+        Dim container As NGTrace2.frmContainer = NewContainer(cfg)
+        container.addBuffer("first")
+        container.newMessage(cfg, "Started by user")
+        container.newData(cfg, Enumerable.Range(4, 9).SelectMany(Function(x) {x, 100 + x}).ToList)
+
+        Dim tbl As DataTable = Nothing
+        Assert.True(container.getValsForX(10, tbl))
+        Assert.Equal({10D, 110D}, {tbl.Rows(0)("Time"), tbl.Rows(0)("Temp")})
+        container.Close()
+    End Sub
+
 End Class
