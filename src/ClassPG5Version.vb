@@ -146,10 +146,9 @@ Public Class ClassPG5Version
                                     If File.Exists(sUserKeyfile) Then
                                         Version.User = ReadIniFile(sUserKeyfile, "User", "UserName", "")
                                     End If
-                                    ' The key is "PG5 " plus the exe version, so a second install
-                                    ' with the same version makes Add throw. The message box then
-                                    ' appears and the rest of this root is not scanned.
-                                    VersionList.Add(Version.Name, Version)
+                                    ' The key is the name followed by the folder of PG5Global.ini,
+                                    ' so two installs of the same version are both listed.
+                                    VersionList.Add(Version.Name & " " & projdir, Version)
                                 End If
                             End If
                         End If

@@ -314,7 +314,7 @@ Public Class DataBuffer
     ''' </summary>
     Friend ReadOnly Property StringLen3 As Integer
         Get
-            Return (_StringIndex And &HFF000000) >> 24
+            Return (_StringIndex >> 24) And &HFF
         End Get
     End Property
 
@@ -528,7 +528,7 @@ Public Class DataBuffer
                     End If
 
                     'Detect variable starting indexing
-                    If curCol.IsStringIndexed Then
+                    If curCol.IsStringIndexed And Not AddRecord Then
                         stringIndexObsCount = stringIndexObsCount + 1
                     End If
 
@@ -938,11 +938,13 @@ Public Class DataBuffer
             'we assume that all datarows are related to the same start time
             W.Item(0) = StartTime.AddMilliseconds(lngTimeoffsetMS)
             W.Item(1) = lngTimeoffsetMS
+            W.Item(2) = lngTimeoffsetMS
 
             'The same for the raw datable
             Dim WR As DataRow = _DataTableRaw.NewRow
             WR.Item(0) = StartTime.AddMilliseconds(lngTimeoffsetMS)
             WR.Item(1) = lngTimeoffsetMS
+            WR.Item(2) = lngTimeoffsetMS
 
             Dim intAppLayerPEBAppID As Integer
             If _IsPEB Then
@@ -954,13 +956,13 @@ Public Class DataBuffer
             'values received as strings (text, integers, decimals...). 
             Dim intValue As Integer
             Dim lngValue As Decimal
-            Dim valueCol As Integer = 2   'first value location in datarow
+            Dim valueCol As Integer = 3   'first value location in datarow
             Dim flgGraphValue As Boolean = False
             For Each sValue In sValues
                 ' An empty or non-numeric string becomes 0 here, and the row is still added.
                 intValue = Val(sValue)
                 'sets Dataset values to display
-                Select Case _ColConfigList(valueCol - 2).DisplayFormat
+                Select Case _ColConfigList(valueCol - 3).DisplayFormat
                     Case DisplayFormat.Time
                         W.Item(valueCol) = getDateTime(StartTime.Year, intValue)
                         flgGraphValue = False
@@ -983,7 +985,7 @@ Public Class DataBuffer
 
                     Case DisplayFormat.TextList
                         If _IsPEB Then
-                            W.Item(valueCol) = getPublicText(intValue, valueCol, intAppLayerPEBAppID)
+                            W.Item(valueCol) = getPublicText(intValue, valueCol - 1, intAppLayerPEBAppID)
                         Else
 
                             W.Item(valueCol) = getText(intValue, _ColConfigList(valueCol - 3).DisplayTextList)
@@ -1051,7 +1053,7 @@ Public Class DataBuffer
 
 
                 If flgGraphValue Then
-                    If _ColConfigList(valueCol - 2).GraphAxis = GraphAxises.Y1 Then
+                    If _ColConfigList(valueCol - 3).GraphAxis = GraphAxises.Y1 Then
                         If lngValue > _maxY1Val Then
                             _maxY1Val = lngValue
                         End If
@@ -1059,7 +1061,7 @@ Public Class DataBuffer
                             _minY1Val = lngValue
                         End If
 
-                    ElseIf _ColConfigList(valueCol - 2).GraphAxis = GraphAxises.Y2 Then
+                    ElseIf _ColConfigList(valueCol - 3).GraphAxis = GraphAxises.Y2 Then
                         If lngValue > _maxY2Val Then
                             _maxY2Val = lngValue
                         End If
@@ -1067,7 +1069,7 @@ Public Class DataBuffer
                             _minY2Val = lngValue
                         End If
 
-                    ElseIf _ColConfigList(valueCol - 2).GraphAxis = GraphAxises.X Then
+                    ElseIf _ColConfigList(valueCol - 3).GraphAxis = GraphAxises.X Then
                         If lngValue > _DurationInMS Then
                             _DurationInMS = lngValue
                         End If
@@ -1200,9 +1202,9 @@ Public Class DataBuffer
 
             For Each it As ClassApplicationTexts In frmControl.PublicEventBufferTexts
                 If it.ID = iAppID Then
-                    ' iIndex is the value column: 3 gives the application name, and 4, 5 and 6
-                    ' look up the Instance, Function and Error sections. Any other column keeps
-                    ' sRes empty.
+                    ' iIndex is the column's index plus 2: 3 gives the application name (column 1),
+                    ' and 4, 5 and 6 look up the Instance, Function and Error sections. Any other
+                    ' column keeps sRes empty.
                     If iIndex = 3 Then
                         sRes = it.Name
                     ElseIf iIndex = 4 Then
@@ -1287,7 +1289,7 @@ Public Class DataBuffer
                             tbl = New DataTable
                             tbl.Columns.Add("PC-TimeStamp", GetType(DateTime))  'pooled data collection time + forced correction
                             tbl.Columns.Add("TimeOffset", GetType(Integer))     'time from designated start on. Milliseconds
-                            tbl.Columns.Add("TimeOffsetFormatted", GetType(Integer))     'time from designated start on. Milliseconds
+                            tbl.Columns.Add("TimeOffsetFormatted", GetType(String))     'time from designated start on, as formatted for the data grid
 
 
                             'Add dataset defined by config. If no config -> nothing as we want to keep only the TimeOffset column
@@ -1305,7 +1307,7 @@ Public Class DataBuffer
                                         tbl.Columns.Add(sColName, Type.GetType("System.Decimal"))
 
                                     Case DisplayFormat.Hexa
-                                        tbl.Columns.Add(sColName, Type.GetType("System.Integer"))
+                                        tbl.Columns.Add(sColName, Type.GetType("System.String"))
 
 
                                     Case DisplayFormat.Milliseconds

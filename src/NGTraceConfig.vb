@@ -113,8 +113,8 @@ Public Class NGTraceConfig
 
             Else 'user buffer type
 
-                ' Every type other than Standard takes this branch and is stored as 1.
-                WriteIniFile(sSettingsfile, "NGTrace", "UserBuffer", 1)
+                ' Every type other than Standard takes this branch and is stored as its number.
+                WriteIniFile(sSettingsfile, "NGTrace", "UserBuffer", CInt(Buffer.Type))
                 ' These reset the CONNECTION values to fixed defaults on each save.
                 ' writeAppSettings has to run afterwards for the user's choices to survive.
                 WriteIniFile(sSettingsfile, "CONNECTION", "StartReg", 0)
@@ -199,12 +199,11 @@ Public Class NGTraceConfig
                     WriteIniFile(sSettingsfile, "GoOnline", "DeviceName", "")
                 End If
 
-                ' The station number is written only when auto station is on; otherwise the stored
-                ' Station is left as it is.
                 If StandAloneConn.SBusAutoStation Then
                     WriteIniFile(sSettingsfile, "GoOnline", "Station", CStr(StandAloneConn.SBusAddr))
                     WriteIniFile(sSettingsfile, "GoOnline", "AutoStation", CStr(1))
                 Else
+                    WriteIniFile(sSettingsfile, "GoOnline", "Station", CStr(StandAloneConn.SBusAddr))
                     WriteIniFile(sSettingsfile, "GoOnline", "AutoStation", CStr(0))
                 End If
 

@@ -34,7 +34,7 @@ Public Class NGTraceDB
     End Property
     ReadOnly Property StringLenght3 As Integer
         Get
-            Return (StringIndex And &HFF000000) >> 24
+            Return (StringIndex >> 24) And &HFF
         End Get
     End Property
     Property LastRecordPointer As Integer = 0

@@ -438,6 +438,7 @@ Public Class NativeMethods
                 ' The ini file's folder name doubles as the .5hw file name. For C:\Proj\NG01\app.x
                 ' the file read is C:\Proj\NG01\NG01.5hw.
                 Dim sSms5hw As String = sAppDir & "\" & sAppName & ".5hw"
+                Me.iniFile = sSms5hw
 
                 'DLL PG5 LoadIni
                 sChannel = modLogfile.ReadIniFile(sSms5hw, "GoOnline", "Channel", "")
@@ -446,8 +447,12 @@ Public Class NativeMethods
                 Me.Ret_Long = PcdRdChanSetupFromIni(sSms5hw, "GoOnline", Me.PCDOPENDATA)
 
                 'write connection into PCD/LinkName file, ie PCD.5hw to be able to retrieve the correct NG01.5hw or NG04.5hw GoOnline link
-                modLogfile.newLogEvent(Now, EventSeverity.INFO, "InitSComm52 writing connection settings To '" & Me.iniFile & "'")
-                Me.Ret_Long = PcdWrChanSetupToIni(Me.iniFile, "GoOnline", Me.PCDOPENDATA)
+                ' Only settings that were read are written back; a failed read is kept for the
+                ' fallback below.
+                If Me.Ret_Long = PCD_OK Then
+                    modLogfile.newLogEvent(Now, EventSeverity.INFO, "InitSComm52 writing connection settings To '" & Me.iniFile & "'")
+                    Me.Ret_Long = PcdWrChanSetupToIni(Me.iniFile, "GoOnline", Me.PCDOPENDATA)
+                End If
             Else 'this will run if we are running IO32 standalone
                 If sIniFile.EndsWith("." & modDeclarations.SettingExt, StringComparison.OrdinalIgnoreCase) Then
                     Me.iniFile = sIniFile
@@ -458,6 +463,7 @@ Public Class NativeMethods
                     Me.Ret_Long = PcdRdChanSetupFromIni(Me.iniFile, "GoOnline", Me.PCDOPENDATA)
                 Else
                     modLogfile.newLogEvent(Now, EventSeverity.WARN, "InitSComm52 error: '" & Me.iniFile & "' not valid")
+                    Return False
                 End If
             End If
 

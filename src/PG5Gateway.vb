@@ -593,8 +593,8 @@ Public Class PG5Gateway
                             .DataBlock.TimeStampMS2 = getDateTime(Now.Year, Value(17))
                             .DataBlock.TimeStampMS2_RecPtr = Value(18)
                             .DataBlock.MaxValueX = Value(19)
-                            .DataBlock.MaxValueX = Value(20)
-                            .DataBlock.MaxValueX = Value(21)
+                            .DataBlock.MaxValueY1 = Value(20)
+                            .DataBlock.MaxValueY2 = Value(21)
 
                             .DataBlock.Reserve1 = Value(22)
                             .DataBlock.Reserve2 = Value(23)

@@ -161,9 +161,8 @@ Public Class RecordItem
                     Me.Value = System.Convert.ToString(Me.IntVal, 2).ToUpper
                 Case DisplayFormat.TextList
                     If buf.IsPublicEventBuffer Then
-                        ' Public event buffers are looked up with the column index plus 3, whereas
-                        ' state lists pass the index unchanged.
-                        Me.Value = buf.getPublicText(Me.IntVal, cnf.Index + 3, buf.PublicAppID)
+                        ' Public event buffers are looked up with the column index plus 2.
+                        Me.Value = buf.getPublicText(Me.IntVal, cnf.Index + 2, buf.PublicAppID)
                     Else
                         Me.Value = buf.getText(Me.IntVal, cnf.DisplayTextList)
                     End If
@@ -201,7 +200,7 @@ Public Class RecordItem
                         If Me.IntVal < 0 Then s = "1" Else s = "0"
                     Else
                         If buf.IsPublicEventBuffer Then
-                            s = buf.getPublicText(Me.IntVal, cnf.Index, buf.PublicAppID)
+                            s = buf.getPublicText(Me.IntVal, cnf.Index + 2, buf.PublicAppID)
                         Else
                             s = buf.getText(Me.IntVal, cnf.DisplayTextList)
                         End If
@@ -213,7 +212,7 @@ Public Class RecordItem
                         If Me.IntVal < 0 Then s = "1" Else s = "0"
                     Else
                         If buf.IsPublicEventBuffer Then
-                            s = buf.getPublicText(Me.IntVal, cnf.Index, buf.PublicAppID)
+                            s = buf.getPublicText(Me.IntVal, cnf.Index + 2, buf.PublicAppID)
                         Else
                             s = buf.getTextLimited(Me.IntVal, cnf.DisplayTextList, cnf.DisplayTextListMin, cnf.DisplayTextListMax)
                         End If

@@ -93,8 +93,9 @@ Public Class frmConfiguration
                 cmbPG5Version.Items.Add(Version.Value)
 
                 ' The list is walked in key order, so if several entries share PG5MainVers the
-                ' last one wins. If none match, nothing is selected.
-                If Version.Value.MainVers = PG5MainVers Then
+                ' last one wins. If none match, nothing is selected. The comparison is of texts,
+                ' as PG5MainVers is empty until a PG5 version is set.
+                If CStr(Version.Value.MainVers) = PG5MainVers Then
                     cmbPG5Version.SelectedIndex = cmbPG5Version.Items.Count - 1
                 End If
             Next
@@ -191,11 +192,16 @@ Public Class frmConfiguration
     End Sub
 
     ''' <summary>
-    ''' This writes into _Config at once, before Save, and Cancel does not undo it.
+    ''' This writes into _Config at once, before Save, and Cancel does not undo it. The unsaved
+    ''' connect-on-startup choice and a typed S-Bus address are kept over setConnectionGUI.
     ''' </summary>
     Private Sub ckbAutoStation_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles ckbAutoStation.CheckedChanged
+        Dim bAutoConnect As Boolean = ckbAutoConnect.Checked
+        Dim sSBusAddress As String = txbSBusAddress.Text
         _Config.StandAloneConn.SBusAutoStation = ckbAutoStation.Checked
         setConnectionGUI()
+        ckbAutoConnect.Checked = bAutoConnect
+        If txbSBusAddress.Enabled And sSBusAddress.Length > 0 Then txbSBusAddress.Text = sSBusAddress
     End Sub
 
     ''' <summary>
@@ -203,12 +209,16 @@ Public Class frmConfiguration
     ''' cases and sets the same mode each time.
     ''' </summary>
     Private Sub rbtSocket_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles rbtUsb.CheckedChanged, rbtSocket.CheckedChanged
+        Dim bAutoConnect As Boolean = ckbAutoConnect.Checked
+        Dim sSBusAddress As String = txbSBusAddress.Text
         If rbtSocket.Checked Then
             _Config.StandAloneConn.Mode = OnlineModes.Socket
         Else
             _Config.StandAloneConn.Mode = OnlineModes.USB
         End If
         setConnectionGUI()
+        ckbAutoConnect.Checked = bAutoConnect
+        If txbSBusAddress.Enabled And sSBusAddress.Length > 0 Then txbSBusAddress.Text = sSBusAddress
     End Sub
 
     Private Function checkValues() As Boolean
@@ -278,7 +288,7 @@ Public Class frmConfiguration
         Try
             ' Each part must be 0..255 with no leading zero, e.g. "01" is rejected. The anchors
             ' stop any extra text before or after.
-            Dim Expression As String = "^(([1-9]?\d|1\d\d|2[0-4]\d|25[0-5]).){3}([1-9]?\d|1\d\d|2[0-4]\d|25[0-5])$"
+            Dim Expression As String = "^(([1-9]?\d|1\d\d|2[0-4]\d|25[0-5])\.){3}([1-9]?\d|1\d\d|2[0-4]\d|25[0-5])$"
 
             If Regex.IsMatch(sInput, Expression) Then  'Expression Match
                 Return True

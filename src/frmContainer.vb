@@ -2060,8 +2060,8 @@ Public Class frmContainer
             dBuffer = New DataBuffer(_NGTraceChannel.Buffer.Columns.Count, dStartTime, "Imported from Excel")
             dBuffer.SetConfig(_NGTraceChannel)
             ' The new buffer becomes the last one in the list, and newImportData below always
-            ' writes into the last buffer.
-            addBuffer(_NGTraceChannel, dBuffer)
+            ' writes into the last buffer. A buffer refused at the ten-buffer limit ends this sheet.
+            If Not addBuffer(_NGTraceChannel, dBuffer) Then Return Nothing
 
             'Read a block of rows at a time
             frmControl.setAppStatus(MessageTypes.Normal, "Reading buffer data (0/" & iNbrDataRows & ")...")

@@ -302,7 +302,7 @@ Partial Public Class frmControl
                 Dim iPos As Integer = PG5AppsDir.Trim("\"c).LastIndexOfAny("\")
                 sBuffer = PG5AppsDir.Substring(iPos + 1)
                 PG5Vers = sBuffer.Substring(sBuffer.Length - 7)
-                PG5MainVers = CStr(CInt(Val(PG5Vers.Replace(".", "")) / 1000))
+                PG5MainVers = CStr(CInt(Val(PG5Vers.Replace(".", ""))) \ 1000)
             End If
 
             Return True
@@ -873,7 +873,7 @@ Partial Public Class frmControl
             Dim sPublic As String
             Dim sGlobalLocation As String
 
-            iVers = CInt(iPG5Vers / 1000)
+            iVers = iPG5Vers \ 1000
             iSubVers = (iPG5Vers Mod 1000) \ 100
             sGlobalLocation = ""
 

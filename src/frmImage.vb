@@ -152,12 +152,15 @@ Public Class frmImage
             myBrush = New SolidBrush(aColor)
 
             ' Y is flipped so larger values sit higher, because bitmap rows count down from the
-            ' top. The square of _XPix by _YPix pixels has its top-left corner at that point.
-            GFX.FillRectangle(myBrush, Convert.ToSingle(X), Convert.ToSingle(_YMax - Y), _XPix, _YPix)
+            ' top. The square of _XPix by _YPix pixels has its bottom-left corner at that point, so
+            ' Y = 0 fills the last rows.
+            GFX.FillRectangle(myBrush, Convert.ToSingle(X), Convert.ToSingle(_YMax - Y - _YPix), _XPix, _YPix)
             ' _BMP stays at data resolution, one data unit per pixel. Only a new scaled copy is
-            ' shown.
+            ' shown, and the copy shown before is released.
             img = ResizeImage(_BMP, _pbxSizeX, _pbxSizeY)
+            Dim oldImg As Image = pbxImage.Image
             pbxImage.Image = img
+            If oldImg IsNot Nothing Then oldImg.Dispose()
 
             Return True
 
@@ -243,7 +246,8 @@ Public Class frmImage
             End If
 
         Catch ex As Exception
-
+            modLogfile.newLogEvent(Now, EventSeverity.ERRO, "btnSaveImage error: " & ex.Message)
+            MessageBox.Show("Failed to save the image: " & ex.Message, DisplayName, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 

@@ -209,8 +209,8 @@ Public Class frmViewConfiguration
             ' When unchecked, the old min and max stay in _Config and are saved unchanged.
             If ckbDefineY1.Checked Then
                 _Config.ViewSettings.GraphY1Override = 1
-                _Config.ViewSettings.GraphY1Min = Val(txbY1Min.Text)
-                _Config.ViewSettings.GraphY1Max = Val(txbY1Max.Text)
+                _Config.ViewSettings.GraphY1Min = CDec(txbY1Min.Text)
+                _Config.ViewSettings.GraphY1Max = CDec(txbY1Max.Text)
             Else
                 _Config.ViewSettings.GraphY1Override = 0
             End If
@@ -223,8 +223,8 @@ Public Class frmViewConfiguration
 
             If ckbDefineY2.Checked Then
                 _Config.ViewSettings.GraphY2Override = 1
-                _Config.ViewSettings.GraphY2Min = Val(txbY2Min.Text)
-                _Config.ViewSettings.GraphY2Max = Val(txbY2Max.Text)
+                _Config.ViewSettings.GraphY2Min = CDec(txbY2Min.Text)
+                _Config.ViewSettings.GraphY2Max = CDec(txbY2Max.Text)
             Else
                 _Config.ViewSettings.GraphY2Override = 0
             End If

@@ -309,8 +309,6 @@ int PcdRdChanSetupFromIniEx(const char *channelIniFile, const char *iniFile, con
 
 int PcdWrChanSetupToIni(const char *iniFile, const char *section, tagPCDOPENDATA *d)
 {
-    /* An empty file name writes nothing. */
-    if (!iniFile || !iniFile[0]) return PCD_OK;
     char n[16][16];
     const char *keys[] = { "Channel", "DeviceName", "PhoneNumber", "Location", "Station", "FdlStation", "AutoStation",
                            "CPU", "Retry", "DontClose", "PguMode", "CountryCode", "AreaCode", "UseDialing" };

@@ -62,6 +62,14 @@ Public Class BufferConfigurationTests
     End Sub
 
     <Fact>
+    Public Sub PublicEventBufferIsSavedAsOne()
+        OpenEditor(BufferTypes.Public).btnSave.PerformClick()
+        Dim readBack As New NGTraceConfig
+        readBack.ReadConfig(SettingFileName)
+        Assert.Equal(BufferTypes.Public, readBack.Buffer.Type)
+    End Sub
+
+    <Fact>
     Public Sub StandardBufferGetsTheDummyCompileFile()
         Dim editor As frmBufferConfiguration = OpenEditor(BufferTypes.Standard)
         editor.txbStartReg.Text = "R 2000"

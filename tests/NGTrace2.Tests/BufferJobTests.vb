@@ -50,7 +50,7 @@ Public Class BufferJobTests
         Dim chart = CType(container.TabXYGraph.Controls(0), frmXYChart).XYChart
         Assert.Equal({2, 2}, {"Temp_0", "Valve_0"}.Select(Function(s) chart.Series(s).Points.Count))
         Dim view As frmImage = CType(container.TabCtrlGraphs.TabPages("TabImage").Controls(0), frmImage)
-        Assert.Equal(Drawing.Color.Red.ToArgb, CType(view.pbxImage.Image, Drawing.Bitmap).GetPixel(125, 251).ToArgb)
+        Assert.Equal(Drawing.Color.Red.ToArgb, CType(view.pbxImage.Image, Drawing.Bitmap).GetPixel(125, 250).ToArgb)
     End Sub
 
     <Fact>
@@ -103,8 +103,14 @@ Public Class BufferJobTests
         container.addBuffer("image")
         container.newData(cfg, New List(Of Integer) From {10, 20, 0})
         Dim view As frmImage = CType(container.TabCtrlGraphs.TabPages("TabImage").Controls(0), frmImage)
-        ' Hue 0 is red; the bitmap's rows count down from the top (255 - Y).
-        Assert.Equal(Drawing.Color.Red.ToArgb, CType(view.pbxImage.Image, Drawing.Bitmap).GetPixel(10, 235).ToArgb)
+        ' Hue 0 is red; the bitmap's rows count down from the top, a 2-pixel square ending at row
+        ' 255 - Y.
+        Assert.Equal(Drawing.Color.Red.ToArgb, CType(view.pbxImage.Image, Drawing.Bitmap).GetPixel(10, 234).ToArgb)
+        ' A point at Y = 0 fills the last rows; the image shown before it is released.
+        Dim previous As Drawing.Image = view.pbxImage.Image
+        container.newData(cfg, New List(Of Integer) From {40, 0, 0})
+        Assert.Equal(Drawing.Color.Red.ToArgb, CType(view.pbxImage.Image, Drawing.Bitmap).GetPixel(40, 254).ToArgb)
+        Assert.Throws(Of ArgumentException)(Function() previous.Width)
 
         ' A click on the picture, on the image tab, shows the pixel's position.
         container.TabCtrlGraphs.SelectTab("TabImage")
@@ -114,6 +120,53 @@ Public Class BufferJobTests
         view.SaveFileDialogImage.FileName = Path.Combine(NewTempDir(), "image.png")
         Assert.Equal({"Save As"}, CloseDialogsDuring(Sub() view.btnSaveImage.PerformClick(), True))
         Assert.Equal({137, 80, 78, 71}, File.ReadAllBytes(view.SaveFileDialogImage.FileName).Take(4).Select(Function(b) CInt(b)))
+
+        ' A file that cannot be written is reported.
+        view.SaveFileDialogImage.FileName = Path.Combine(NewTempDir(), "missing", "image.png")
+        Assert.Equal({"Save As", DisplayName}, CloseDialogsDuring(Sub() view.btnSaveImage.PerformClick(), True))
+    End Sub
+
+    <Fact>
+    Public Sub StringColumnTakesItsWordsAndTheNextColumnItsOwn()
+        Dim cfg As NGTraceConfig = NewUserConfig("0,Long,0,,80,Name,%00a,0,0,0", "2,Long,0,,80,Count,%d,0,0,0")
+        ' String 0 is 8 characters long, two words, so a record is three words.
+        cfg.DataBlock.StringIndex = 8
+        Dim container As NGTrace2.frmContainer = ContainerWithBuffers(cfg, 0)
+        container.addBuffer("strings")
+        container.newData(cfg, New List(Of Integer) From {&H41424344, &H45460000, 7})
+        Assert.Equal({"ABCD EF", "7"}, {GridOf(container).Rows(0).Cells("Name").Value, GridOf(container).Rows(0).Cells("Count").Value})
+    End Sub
+
+    <Fact>
+    Public Sub ImportedRawValuesFillTheirOwnColumns()
+        Dim cfg As NGTraceConfig = NewUserConfig("0,Long,0,,80,Count,%d,0,0,0", "1,Long,0,,80,State,%s,0,0,0", "2,Long,0,,80,Code,%h,0,0,0")
+        cfg.Buffer.Columns(1).DisplayTextList.Add(1, "On")
+        Dim buffer As New DataBuffer(3, Now, "Imported from Excel")
+        buffer.SetConfig(cfg)
+        buffer.AddRecordIntString(500, New List(Of String) From {"5", "1", "255"})
+        Assert.Equal({"500", "5", "On", "0xFFh"}, buffer.Table.Rows(0).ItemArray.Skip(2).Select(Function(v) CStr(v)))
+    End Sub
+
+    <Fact>
+    Public Sub PublicEventRecordsShowTheTextsOfTheirApplication()
+        ' The public event buffer's first columns as DefinePubEventConfig defines them, the
+        ' instance as a text list column.
+        Dim cfg As NGTraceConfig = NewUserConfig("0,Long,0,,130,Time,%t,0,0,0", "1,Byte,3,,80,Application,%s,0,0,0", "1,Byte,2,,80,Instance,%F,0,0,0")
+        Dim columns As List(Of BufferColumnConfig) = cfg.Buffer.Columns
+        cfg.Buffer = New BufferConfig(BufferTypes.Public) With {.Columns = columns}
+        Dim texts As New ClassApplicationTexts(1, "Boiler")
+        texts.addSectionText("Instance", 2, "Pump")
+        Dim frm As frmControl = Global.NGTrace2.My.MyProject.Forms.frmControl
+        frm.PublicEventBufferTexts.Add(texts)
+        Try
+            Dim buffer As New DataBuffer(3, Now, "Started by PCD")
+            buffer.SetConfig(cfg)
+            buffer.AddRecordRaw(0, New List(Of Integer) From {0, 1, 2})
+            buffer.AddRecordIntString(0, New List(Of String) From {"0", "1", "2"})
+            Assert.Equal({"Boiler", "Pump", "Pump"}, {buffer.Table.Rows(0)("Application"), buffer.Table.Rows(0)("Instance"), buffer.Table.Rows(1)("Instance")})
+        Finally
+            frm.PublicEventBufferTexts.Remove(texts)
+        End Try
     End Sub
 
     <Fact>

@@ -26,6 +26,31 @@ Public Class PcdTests
     End Sub
 
     <Fact>
+    Public Sub OpenReadsTheNgt3HeaderWithItsStringLengthsAndMaxima()
+        ' String 3 is 128 characters long; items 19 to 21 hold the maxima of X, Y1 and Y2.
+        UsePcd({"STATUS RUN", StartRegister, "DB 4000 SIZE 26",
+                "DB 4000 = 'NGT3' 'BOIL' 1 26 0 0 0x80000000 5 0 0 0 0 2 1 0 0 0 0 0 500 600 700 0 0"})
+        Dim cfg As New NGTraceConfig
+        OpenGateway(cfg)
+        Assert.Equal("NGT3", cfg.DataBlock.TraceVersion)
+        Assert.Equal(128, cfg.DataBlock.StringLenght3)
+        Assert.Equal(2 + 31, cfg.DataBlock.EffRecordLength)
+        Assert.Equal({500, 600, 700}, {cfg.DataBlock.MaxValueX, cfg.DataBlock.MaxValueY1, cfg.DataBlock.MaxValueY2})
+        Dim buffer As New DataBuffer(2, Now, "test")
+        buffer.SetConfig(cfg)
+        Assert.Equal(128, buffer.getStringLen(3))
+    End Sub
+
+    <Fact>
+    Public Sub SettingsFileWithAnotherExtensionLeavesTheDriverUnset()
+        UsePcd(Memory)
+        SettingFileName = Path.ChangeExtension(SettingFileName, "txt")
+        File.WriteAllText(SettingFileName, "")
+        Dim gate As New PG5Gateway(New NGTraceConfig)
+        Assert.Equal("", File.ReadAllText(SettingFileName))
+    End Sub
+
+    <Fact>
     Public Sub StartRegisterWithoutTheDMarkIsRefused()
         UsePcd(Memory.Concat({"R 100 = 4000"}).ToArray)
         Dim cfg As New NGTraceConfig
@@ -84,6 +109,9 @@ Public Class PcdTests
             Dim grid As DataGridView = CType(frm.ActiveContainer.TabDataGrid.Controls(0), frmDataGrid).dgvValues
             WaitFor(Function() grid.Rows.Count >= 3)
             Assert.Equal(3, grid.Rows.Count)
+            ' The settings read are written back into the device's .5hw.
+            Dim sDeviceDir As String = Path.GetDirectoryName(SettingFileName)
+            Assert.Equal("0", ReadIniFile(Path.Combine(sDeviceDir, Path.GetFileName(sDeviceDir) & ".5hw"), "GoOnline", "Station"))
             frm.btnConnect.PerformClick()
             Assert.Equal("Connect", frm.btnConnect.Text)
             frm.Close()

@@ -82,6 +82,17 @@ Public Class XYChartTests
         Assert.True(container.getValsForX(10, tbl))
         Assert.Equal({10D, 110D}, {tbl.Rows(0)("Time"), tbl.Rows(0)("Temp")})
         container.Close()
+
+        ' A hexadecimal column and an offset shown in seconds are taken as the grid shows them.
+        cfg = NewUserConfig("0,Long,0,,80,Time,%d,0,3,0", "1,Long,0,,80,Code,%h,0,0,0")
+        cfg.ViewSettings.DataGridTimeOffsetFormat = OffsetTimeFormat.Seconds
+        container = NewContainer(cfg)
+        container.addBuffer("first")
+        container.newData(cfg, New List(Of Integer) From {4, 255})
+        tbl = Nothing
+        Assert.True(container.getValsForX(4, tbl))
+        Assert.Equal("00 00 00 FF", tbl.Rows(0)("Code"))
+        container.Close()
     End Sub
 
 End Class
