@@ -115,13 +115,13 @@ Public Class NGTraceConfig
 
                 ' Every type other than Standard takes this branch and is stored as its number.
                 WriteIniFile(sSettingsfile, "NGTrace", "UserBuffer", CInt(Buffer.Type))
-                ' These reset the CONNECTION values to fixed defaults on each save.
+                ' These reset the other CONNECTION values to fixed defaults on each save.
                 ' writeAppSettings has to run afterwards for the user's choices to survive.
                 WriteIniFile(sSettingsfile, "CONNECTION", "StartReg", 0)
                 WriteIniFile(sSettingsfile, "CONNECTION", "AutoConnect", 0)
-                WriteIniFile(sSettingsfile, "CONNECTION", "ReadInterval", 1000)
-                WriteIniFile(sSettingsfile, "CONNECTION", "MaxRows", 500)
-                WriteIniFile(sSettingsfile, "CONNECTION", "MaxGraph", 20)
+                WriteIniFile(sSettingsfile, "CONNECTION", "ReadInterval", Buffer.ReadIntervalMS)
+                WriteIniFile(sSettingsfile, "CONNECTION", "MaxRows", Buffer.MaxRows)
+                WriteIniFile(sSettingsfile, "CONNECTION", "MaxGraph", Buffer.MaxGraph)
                 WriteIniFile(sSettingsfile, "CONNECTION", "AutoExport", 0)
                 WriteIniFile(sSettingsfile, "CONNECTION", "IndexFile", 0)
                 WriteIniFile(sSettingsfile, "CONNECTION", "ExportFile", "NGTrace.xlsx")
@@ -1185,8 +1185,8 @@ Public Class NGTraceConfig
                     Exit While
                 End If
                 ' The next search starts after the text just read. In the example above it starts
-                ' at index 5 and finds the next backslash at 6.
-                iStart = istop + sText.Length
+                ' at the next backslash, index 6.
+                iStart = istop + 1 + sText.Length
             End While
 
             Return ListOfElements

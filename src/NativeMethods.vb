@@ -492,7 +492,8 @@ Public Class NativeMethods
             If Not modDeclarations.IsPG5AddOn Then 'this will run if we are running IO32 standalone
                 ' Standalone mode writes the settings now in PCDOPENDATA back to SettingFileName.
                 ' A failed write returns False before DriverOK is set.
-                If PcdWrChanSetupToIni(modDeclarations.SettingFileName, "GoOnline", Me.PCDOPENDATA) <> PCD_OK Then
+                Me.Ret_Long = PcdWrChanSetupToIni(modDeclarations.SettingFileName, "GoOnline", Me.PCDOPENDATA)
+                If Me.Ret_Long <> PCD_OK Then
                     Call COM_ERROR_HANDLER(Me.Ret_Long)
                     Me.PCD_Conn.ErrMsg = "Wrinting Ini file Error : " & Err.Description
                     Return False

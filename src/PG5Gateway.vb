@@ -263,6 +263,7 @@ Public Class PG5Gateway
             Return False
 
         Catch ex As Exception
+            If reader IsNot Nothing Then reader.Close()
             Return False
         End Try
     End Function
@@ -717,7 +718,7 @@ Public Class PG5Gateway
             pcdTotalLength = _NGTraceConfig.DataBlock.TotalLength
 
             ' Berechnung der Anzahl der Eintraege im Platzhalter (Anz. Rec % Rec.Laenge)
-            NbrOfRecordsAvailInPCD = (pcdTotalLength - pcdRecIndex) / RecordLength
+            NbrOfRecordsAvailInPCD = (pcdTotalLength - pcdRecIndex) \ RecordLength
 
             If iRecNbr > NbrOfRecordsAvailInPCD Then
                 iRecNbr = NbrOfRecordsAvailInPCD

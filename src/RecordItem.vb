@@ -52,7 +52,7 @@ Public Class RecordItem
                 Dim b0 As Integer = iVal And &HFF 'LSB (&H000000FF)
                 Dim b1 As Integer = (iVal And &HFF00) >> 8
                 Dim b2 As Integer = (iVal And &HFF0000) >> 16
-                Dim b3 As Integer = (iVal And &HFF000000) >> 24  'MSB
+                Dim b3 As Integer = (iVal >> 24) And &HFF  'MSB
                 ' Characters are taken from the most significant byte down, and a space separates
                 ' each call's characters from earlier ones. The first zero byte ends the string
                 ' for this and every later call, and UsedIndexLength then holds the number of

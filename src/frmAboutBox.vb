@@ -7,6 +7,8 @@ Public Class frmAboutBox
 
     Private Sub frmAboutBox_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         Icon = DisplayIcon
+        ' The form sees Escape first, whichever control has the focus.
+        Me.KeyPreview = True
 
         Me.Text = String.Format("About {0}", DisplayName)
         ' Initialize all of the text displayed on the About Box.

@@ -1310,6 +1310,11 @@ Public Class frmContainer
             Return True
         Catch ex As Exception
             newLogEvent(Now, EventSeverity.ERRO, "exportBuffer error: " & ex.Message)
+            ' Excel is ended here too, so a failed export leaves no Excel process behind.
+            If xlApp IsNot Nothing Then
+                xlApp.Quit()
+                releaseObject(xlApp)
+            End If
             Return False
         End Try
     End Function
@@ -1619,6 +1624,7 @@ Public Class frmContainer
         Dim bufferCfg As BufferConfig
         Dim sConfigSheet As String
         Dim dbuffer As DataBuffer
+        Dim Conn As OleDbConnection = Nothing
         'FIRST ASK FOR THE FILE:
         Try
             Dim result As DialogResult = OpenImportFileDialog.ShowDialog()
@@ -1651,7 +1657,7 @@ Public Class frmContainer
             csb("Extended Properties") = "Excel 12.0 Xml;HDR=No;IMEX=1"
             constr = csb.ConnectionString
 
-            Dim Conn As New OleDbConnection(constr)
+            Conn = New OleDbConnection(constr)
             Conn.Open()
             'Get All Sheets Name from Excel Workbook
             Dim Cmd As New OleDbCommand
@@ -1715,6 +1721,9 @@ Public Class frmContainer
         Catch ex As Exception
             newLogEvent(Now, EventSeverity.ERRO, "importBuffersFromExcel error: " & ex.Message)
             Return False
+        Finally
+            ' Also on an aborted import, so the workbook is not left locked.
+            If Conn IsNot Nothing Then Conn.Close()
         End Try
     End Function
 
@@ -1840,7 +1849,7 @@ Public Class frmContainer
                             Case "startreg"
                                 bufferCfg.StartMedia = New PCDMedia(sVarValue.Trim)
                             Case "recordinterval"
-                                bufferCfg.ReadIntervalMS = Val(sVarValue.Trim)
+                                bufferCfg.RecordIntervalMS = Val(sVarValue.Trim)
                             Case "recordchange"
                                 bufferCfg.RecordDelta = Val(sVarValue.Trim)
                             Case "recordmemory"

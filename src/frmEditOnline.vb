@@ -40,7 +40,9 @@ Public Class frmEditOnline
     Private Sub btnWrite_Click(sender As System.Object, e As System.EventArgs) Handles btnWrite.Click
         Try
             If checkInt32Value(txbNewValue.Text) Then
-                frmControl.writeDataRegister(_PCDMedia, CInt(txbNewValue.Text))
+                If Not frmControl.writeDataRegister(_PCDMedia, CInt(txbNewValue.Text)) Then
+                    MessageBox.Show("The value could not be written to " & _PCDMedia.FullAddress & ".", DisplayName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+                End If
             Else
                 MessageBox.Show("Please specify a valid integer value to write.", DisplayName, MessageBoxButtons.OK, MessageBoxIcon.Error)
             End If

@@ -100,7 +100,7 @@ Public Class frmImage
             ' Keeps the label on the right edge of the resized picture box.
             lblXMax.Location = New Point(58 + _pbxSizeX, lblXMax.Location.Y)
 
-            Return False
+            Return True
         Catch ex As Exception
             modLogfile.newLogEvent(Now, EventSeverity.ERRO, "defineImage error: " & ex.Message)
             Return False

@@ -130,10 +130,10 @@ Public Class frmViewConfiguration
                                     "Edit view settings check", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 End If
 
+                ' When checkValues fails, nothing is applied or written and the dialog stays open
+                ' for the value to be corrected.
+                Me.Close()
             End If
-            ' The dialog closes in every case. When checkValues fails, nothing is applied or
-            ' written.
-            Me.Close()
         Catch ex As Exception
 
         End Try
