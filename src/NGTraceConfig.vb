@@ -1337,6 +1337,7 @@ Public Class NGTraceConfig
 
         Catch ex As Exception
             newLogEvent(Now, EventSeverity.ERRO, "writeConfiguration Error:  " & ex.Message)
+            If f IsNot Nothing Then f.Close()
             Return False
         End Try
 

@@ -485,7 +485,7 @@ Public Class NativeMethods
             Else
                 'DLL load failed
                 Call COM_ERROR_HANDLER(Ret_Long)
-                Me.PCD_Conn.ErrMsg = "Read Channel Settings Error : " & Err.Description
+                Me.PCD_Conn.ErrMsg = "Read Channel Settings Error : " & Me.PCD_Conn.ErrMsg
                 modLogfile.newLogEvent(Now, EventSeverity.INFO, "SComm52 DLL loading failed: " & Me.PCD_Conn.ErrMsg)
             End If
 
@@ -495,7 +495,7 @@ Public Class NativeMethods
                 Me.Ret_Long = PcdWrChanSetupToIni(modDeclarations.SettingFileName, "GoOnline", Me.PCDOPENDATA)
                 If Me.Ret_Long <> PCD_OK Then
                     Call COM_ERROR_HANDLER(Me.Ret_Long)
-                    Me.PCD_Conn.ErrMsg = "Wrinting Ini file Error : " & Err.Description
+                    Me.PCD_Conn.ErrMsg = "Wrinting Ini file Error : " & Me.PCD_Conn.ErrMsg
                     Return False
                 End If
             End If
@@ -1113,7 +1113,7 @@ Public Class NativeMethods
                 Call COM_ERROR_HANDLER(Me.Ret_Long)
             Else
                 ' Clear null characters
-                AllItems = System.Text.Encoding.UTF7.GetString(pcdinfo.szSystemName)
+                AllItems = System.Text.Encoding.Default.GetString(pcdinfo.szSystemName)
                 readPCD.SystemName = AllItems.Replace(Convert.ToChar(0), "")
 
                 AllItems = pcdinfo.SerialNumber(7).ToString("X2") & pcdinfo.SerialNumber(6).ToString("X2") & pcdinfo.SerialNumber(5).ToString("X2") & pcdinfo.SerialNumber(4).ToString("X2")
@@ -1121,13 +1121,13 @@ Public Class NativeMethods
                 ' 34 12 give "12345678". Bytes 0 to 3 are not used.
                 readPCD.SerialNumber = pcdinfo.SerialNumber(7).ToString("X2") & pcdinfo.SerialNumber(6).ToString("X2") & pcdinfo.SerialNumber(5).ToString("X2") & pcdinfo.SerialNumber(4).ToString("X2")
 
-                AllItems = System.Text.Encoding.UTF7.GetString(pcdinfo.szFWVersion)
+                AllItems = System.Text.Encoding.Default.GetString(pcdinfo.szFWVersion)
                 readPCD.Firmware = AllItems.Replace(Convert.ToChar(0), "")
 
                 ' Only the first six of the eight MAC bytes are used, in stored order.
                 readPCD.MAC = pcdinfo.MACAddress(0).ToString("X2") & pcdinfo.MACAddress(1).ToString("X2") & pcdinfo.MACAddress(2).ToString("X2") & pcdinfo.MACAddress(3).ToString("X2") & pcdinfo.MACAddress(4).ToString("X2") & pcdinfo.MACAddress(5).ToString("X2")
 
-                AllItems = System.Text.Encoding.UTF7.GetString(pcdinfo.szFabDate)
+                AllItems = System.Text.Encoding.Default.GetString(pcdinfo.szFabDate)
                 ' Hardware receives the szFabDate text.
                 readPCD.Hardware = AllItems.Replace(Convert.ToChar(0), "")
 

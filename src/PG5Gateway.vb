@@ -506,8 +506,9 @@ Public Class PG5Gateway
     Friend Function UpdateRecorLenght(ByVal iRecLen As Integer) As Boolean
         Try
             _NGTraceConfig.DataBlock.RecordLength = iRecLen
-
+            Return True
         Catch ex As Exception
+            Return False
         End Try
     End Function
 

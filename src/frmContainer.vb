@@ -985,7 +985,7 @@ Public Class frmContainer
                             End If
                         Next
                         ' The implicit string conversion throws on a non-numeric cell. That ends
-                        ' this block in the catch with False and no log entry.
+                        ' this block in the catch with False and a log entry.
                         iTimestamp = sData(i * iNbrItems + 1)
 
                         Dim bMessage As Boolean = False
@@ -1032,6 +1032,7 @@ Public Class frmContainer
 
             Return True
         Catch ex As Exception
+            newLogEvent(Now, EventSeverity.ERRO, "newImportData error: " & ex.Message)
             Return False
         End Try
 

@@ -131,6 +131,7 @@ Partial Public Class frmControl
                     If Not promtForBufferType(SettingFileName) Then
                         newLogEvent(Now, EventSeverity.WARN, "User did not select buffer type on prompt!")
                         Me.Close()
+                        Exit Sub
                     End If
                 End If
 
@@ -300,7 +301,7 @@ Partial Public Class frmControl
             End If
             If PG5AppsDir.Length > 0 Then
                 Dim iPos As Integer = PG5AppsDir.Trim("\"c).LastIndexOfAny("\")
-                sBuffer = PG5AppsDir.Substring(iPos + 1)
+                sBuffer = PG5AppsDir.Trim("\"c).Substring(iPos + 1)
                 PG5Vers = sBuffer.Substring(sBuffer.Length - 7)
                 PG5MainVers = CStr(CInt(Val(PG5Vers.Replace(".", ""))) \ 1000)
             End If
@@ -716,6 +717,7 @@ Partial Public Class frmControl
 
     Public Function ReadTextFile(ByVal sFile As String) As Boolean
         Dim bOutput As Boolean
+        Dim oStream As System.IO.StreamReader = Nothing
         Try
             Dim sLine As String
             Dim sListOfTemplates() As String
@@ -725,7 +727,7 @@ Partial Public Class frmControl
             If IO.File.Exists(sFile) Then
                 newLogEvent(Now, EventSeverity.INFO, "ReadTextFile reads file '" & sFile & "'")
 
-                Dim oStream As New System.IO.StreamReader(sFile)
+                oStream = New System.IO.StreamReader(sFile)
                 Dim iIDnumb As Integer
                 Dim objTemplate As ClassApplicationTexts = Nothing
                 sSection = ""
@@ -788,7 +790,8 @@ Partial Public Class frmControl
                                             Else
                                                 sKey = sListOfTemplates(1).Trim
                                             End If
-                                            objTemplate.addSectionText(sSection, iIDnumb, sKey)
+                                            ' Texts before the Application section have no application to go to.
+                                            If objTemplate IsNot Nothing Then objTemplate.addSectionText(sSection, iIDnumb, sKey)
                                         End If
                                     End If
                                 End If
@@ -809,6 +812,7 @@ Partial Public Class frmControl
             Return True
         Catch ex As Exception
             newLogEvent(Now, EventSeverity.ERRO, "ReadTextFile error: " & ex.Message)
+            If oStream IsNot Nothing Then oStream.Close()
             Return False
         End Try
     End Function
@@ -931,7 +935,7 @@ Partial Public Class frmControl
                 For Each sPG5Inst As String In listOfVersions
                     sBuffer = sPG5Inst.Substring(sPG5Inst.Length - 7)
                     sBuffer = sBuffer.Replace(".", "")
-                    If Val(sBuffer) / 1000 = iPG5Vers / 1000 Then
+                    If Val(sBuffer) \ 1000 = iPG5Vers \ 1000 Then
                         Return IO.Path.Combine(sProgramFolder, sPG5Inst)
                     End If
                 Next
@@ -1356,6 +1360,7 @@ Partial Public Class frmControl
                 Return False
             End If
         Catch ex As Exception
+            newLogEvent(Now, EventSeverity.ERRO, "setPG5Port error: " & ex.Message)
             Return False
         Finally
             Cursor = Cursors.Default

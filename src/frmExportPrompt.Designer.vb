@@ -51,7 +51,7 @@ Partial Class frmExportPrompt
         Me.gpbSelectBuffer.Size = New System.Drawing.Size(269, 68)
         Me.gpbSelectBuffer.TabIndex = 2
         Me.gpbSelectBuffer.TabStop = False
-        Me.gpbSelectBuffer.Text = "Select elements to clear"
+        Me.gpbSelectBuffer.Text = "Select elements to export"
         '
         'cmbBuffers
         '

@@ -155,6 +155,8 @@ Public Class frmImage
             ' top. The square of _XPix by _YPix pixels has its bottom-left corner at that point, so
             ' Y = 0 fills the last rows.
             GFX.FillRectangle(myBrush, Convert.ToSingle(X), Convert.ToSingle(_YMax - Y - _YPix), _XPix, _YPix)
+            myBrush.Dispose()
+            GFX.Dispose()
             ' _BMP stays at data resolution, one data unit per pixel. Only a new scaled copy is
             ' shown, and the copy shown before is released.
             img = ResizeImage(_BMP, _pbxSizeX, _pbxSizeY)
