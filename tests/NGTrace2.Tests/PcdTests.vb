@@ -46,6 +46,7 @@ Public Class PcdTests
         UsePcd(Memory)
         SettingFileName = Path.ChangeExtension(SettingFileName, "txt")
         File.WriteAllText(SettingFileName, "")
+        ' Making the gateway reads the connection settings of SettingFileName.
         Dim gate As New PG5Gateway(New NGTraceConfig)
         Assert.Equal("", File.ReadAllText(SettingFileName))
     End Sub
