@@ -62,7 +62,7 @@ Public Class BufferConfigurationTests
     End Sub
 
     <Fact>
-    Public Sub PublicEventBufferIsSavedAsOne()
+    Public Sub PublicEventBufferIsSavedAsPublic()
         OpenEditor(BufferTypes.Public).btnSave.PerformClick()
         Dim readBack As New NGTraceConfig
         readBack.ReadConfig(SettingFileName)
