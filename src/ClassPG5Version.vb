@@ -187,8 +187,9 @@ Public Class ClassPG5Version
             If parts(0).Length < 1 Then Return ""
             x = parts(0).Substring(parts(0).Length - 1)
             y = parts(1)
-            z = parts(2)
-            number = x & "." & y & "." & z
+            ' A version of two parts, e.g. "2.1", has no third part.
+            If parts.Length > 2 Then z = "." & parts(2) Else z = ""
+            number = x & "." & y & z
             Return number
 
         Catch ex As Exception

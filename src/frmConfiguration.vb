@@ -165,7 +165,11 @@ Public Class frmConfiguration
             ' existing file, so an empty path keeps saving to SettingFileName.
             Dim savedSettingsFile As String = SettingFileName
 
-            applyValues()
+            ' A failure, e.g. no PG5 version chosen, is shown; the settings applied before it are
+            ' still saved.
+            If Not applyValues() Then
+                MessageBox.Show("Not all settings could be applied: is a PG5 version to use chosen?", DisplayName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+            End If
 
             If Not IsPG5AddOn Then
                 If txbConfigFile.Text.Length > 0 Then

@@ -25,7 +25,8 @@ Public Class SettingsFormTests
 
         form.txbIPAddress.Text = "127.0.0.1"
         form.txbExportFile.Text = "/data/Trace.xlsx"
-        form.btnSave.PerformClick()
+        ' Where no PG5 version is chosen, a message says so and the other settings are saved.
+        CloseDialogsDuring(Sub() form.btnSave.PerformClick())
         Assert.Equal("127.0.0.1", ReadIniFile(sFile, "GoOnline", "DeviceName"))
         Assert.Equal("SOCKET", ReadIniFile(sFile, "GoOnline", "Channel"))
         Assert.Equal("/data/Trace.xlsx", ReadIniFile(sFile, "CONNECTION", "ExportFile"))
@@ -44,7 +45,7 @@ Public Class SettingsFormTests
         form.rbtUsb.Checked = True
         Assert.Equal({"True", "7"}, {CStr(form.ckbAutoConnect.Checked), form.txbSBusAddress.Text})
 
-        form.btnSave.PerformClick()
+        CloseDialogsDuring(Sub() form.btnSave.PerformClick())
         Assert.Equal({"1", "S-Bus USB", "0", "7"}, {ReadIniFile(sFile, "CONNECTION", "AutoConnect"), ReadIniFile(sFile, "GoOnline", "Channel"),
                                                     ReadIniFile(sFile, "GoOnline", "AutoStation"), ReadIniFile(sFile, "GoOnline", "Station")})
     End Sub
