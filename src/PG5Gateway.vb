@@ -271,7 +271,7 @@ Public Class PG5Gateway
 
     Friend Function GetSymbolNamesFromPCD(ByVal sPCDFile As String, ByRef Symbols As SymbolContainer) As Boolean
         Dim reader As ProcessStartInfo
-        Dim process As Process
+        Dim process As Process = Nothing
         Dim sDispExe As String
 
         Dim feld() As String
@@ -355,6 +355,9 @@ Public Class PG5Gateway
 
         Catch ex As Exception
             Return False
+        Finally
+            ' Also after an error, so the tool's output pipe is not left open.
+            If process IsNot Nothing Then process.Dispose()
         End Try
     End Function
 

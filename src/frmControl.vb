@@ -976,7 +976,8 @@ Partial Public Class frmControl
                     Else
                         _TraceStatus = TraceStatuses.Disconnected
                         Beep()
-                        MsgBox("PCD_Conn connection aborted !" & vbCrLf & pg5Gate.Conn.ErrMsg)
+                        ' The gateway is still Nothing when making it failed.
+                        MsgBox("PCD_Conn connection aborted !" & vbCrLf & If(pg5Gate Is Nothing, "", pg5Gate.Conn.ErrMsg))
                     End If
                 ElseIf pg5Gate.Conn.Connected Then
                     newLogEvent(Now, EventSeverity.INFO, "Disconnect command received from User Interface")
