@@ -5,7 +5,6 @@ Imports System.Windows.Forms
 Imports System.IO.File
 Imports System.IO.Path
 Imports NGTrace2.modDeclarations
-Imports NGTrace2.Form_Control
 Imports NGTrace2.modLogfile
 Imports Microsoft.VisualBasic.FileIO
 
@@ -153,7 +152,6 @@ Public Class ClassCrypto
             Dim Descriptionsection As Boolean
             If System.IO.File.Exists(CrypFile) Then
                 Dim fileBytes As Byte() = My.Computer.FileSystem.ReadAllBytes(CrypFile)
-                Dim IsNGTD As Boolean
                 If System.IO.File.Exists(TempFile) Then
                     System.IO.File.Delete(TempFile)
                 End If

@@ -198,7 +198,7 @@ Public Class PG5Gateway
         Dim reader As StreamReader
         Dim sLine As String
         Dim feld() As String
-        Dim sDataType, sLen, sAddress, sName, sComment As String
+        Dim sDataType, sAddress, sName, sComment As String
         Dim bDataLine As Boolean
         Dim iLine As Integer = 0
 
@@ -275,7 +275,7 @@ Public Class PG5Gateway
         Dim sDispExe As String
 
         Dim feld() As String
-        Dim sDataType, sLen, sAddress, sName, sComment As String
+        Dim sDataType, sAddress, sName, sComment As String
         Dim bDataLine As Boolean
         Dim iLine As Integer = 0
         Dim sLine As String
@@ -363,10 +363,8 @@ Public Class PG5Gateway
 
 
     Friend Function OpenPG5() As Boolean
-        Dim iChanNbr As Integer
         Dim PCDStatus As PCD_STATUS
         Dim IsNewStatus As Boolean
-        Dim ExistingMedium As Boolean
         Dim Symbols As New List(Of PCDMedia)
 
         Try
@@ -669,7 +667,6 @@ Public Class PG5Gateway
     ' RRMMTTHHNNSS implemented to increase range of NTGRACE2 from Jan to Nov year20xx
     Private Function getDateTime(ByVal year As Integer, reg As Long) As DateTime
         Dim result As DateTime
-        Dim i As Integer
         Dim aMonth(5) As Long
 
 
@@ -704,7 +701,6 @@ Public Class PG5Gateway
 
     Friend Function ReadDBData(ByVal iRecNbr As Integer, ByRef Data() As Integer) As Boolean
         Dim buffer() As Integer
-        Dim dataRecIndex As Integer
         Dim pcdRecIndex As Integer
         Dim pcdLength As Integer
         Dim RecordLength As Integer
@@ -748,7 +744,7 @@ Public Class PG5Gateway
 
             ' Gesamtlaenge aztuell zulesender Bytes >= Platzhalter?
             iBytesRead = 0
-            Dim AreaEnd, PCDAreaOffSet, iBytesAvail As Integer
+            Dim PCDAreaOffSet, iBytesAvail As Integer
             ' If the request runs past the end of the ring, the tail is read first and the rest is
             ' read from RecordIndex. With the start at 976 and 5 records (40 elements), this reads
             ' 24 elements at 976, then 16 at 16.
@@ -833,7 +829,6 @@ Public Class PG5Gateway
     End Function
 
     Friend Function readRegister(ByVal register As PCDMedia, ByRef iValue As Integer) As Boolean
-        Dim iPos As Integer
         Dim PCDValues() As Integer
 
         Try
@@ -856,8 +851,6 @@ Public Class PG5Gateway
     End Function
 
     Friend Function writeRegister(ByVal register As PCDMedia, ByVal iValue As Integer) As Boolean
-        Dim iPos As Integer
-        Dim PCDValues() As Integer
 
         Try
             ' Only register media are written. Any other media type returns False.
@@ -968,7 +961,6 @@ Public Class PG5Gateway
     End Function
 
     Public Function ReadString(ByVal reg As Integer) As String
-        Dim Status As Integer
         Dim k2Exp24 As New Decimal(16777216)
         Dim k2Exp16 As Long = 65536
         Dim k2Exp8 As Long = 256

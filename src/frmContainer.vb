@@ -159,8 +159,6 @@ Public Class frmContainer
         Dim Column As DataColumn
         Dim ColConf As BufferColumnConfig
         Dim i As Integer
-        Dim rowColumn As DataColumn
-        Dim rowValue As Object
 
         Try
             'if the XYGraph has not been initialised return
@@ -954,7 +952,6 @@ Public Class frmContainer
                 Dim iNbrItems As Integer
                 Dim iNbrRecords As Integer
                 Dim iTimestamp As Integer
-                Dim iValue As Integer
                 Dim lstTempString As List(Of String)
                 Dim sTempValue As String
                 Dim i As Integer
@@ -1324,7 +1321,6 @@ Public Class frmContainer
         Try
             Dim iRow, iOffset, iColIdx As Integer
             Dim sValue As String
-            Dim sDspType As String
             Dim BufferCfg As BufferConfig = _NGTraceChannel.Buffer
 
             'write file header and buffer information
@@ -1465,7 +1461,6 @@ Public Class frmContainer
         Dim iTimeOffset As Integer
         Dim sTimeOffset As String
         Dim tTimeConverted As Date
-        Dim sValue As String
         Dim iColumn As Integer
         Dim iValue As Integer
 
@@ -1475,7 +1470,6 @@ Public Class frmContainer
             Dim iRow As Integer
             Dim rng As Object
             Dim arrValues As String(,)
-            Dim bTimeOffsetFormatted As Boolean 'indicates if a MS value is to be displayed
             Dim bIsDate As Boolean 'indicates if a datetime value is to be displayed
             Dim o As Integer
 
@@ -1736,7 +1730,6 @@ Public Class frmContainer
             Dim bufferCfg As BufferConfig
 
             Dim sValueColumn, sSQL As String
-            Dim iRecType As Integer
 
             Dim sVarName As String
             Dim sVarValue As String
@@ -1751,7 +1744,6 @@ Public Class frmContainer
             Dim iValueColIndex As Integer
             Dim iStartofConfig As Integer
             Dim bNGTraceSectionFound As Boolean
-            Dim bOK As Boolean
             Dim iRowIdx As Integer
             Dim dr As OleDbDataReader
             Dim sColumnName As String
@@ -1996,7 +1988,6 @@ Public Class frmContainer
             Dim sTime As String
             Dim iNbrValueColumns As Integer
             Dim iNbrDataRows As Integer
-            Dim iValueIdx As Integer
             Dim iRowIdx As Integer
             Dim iDataStartRow As Integer
             Dim bNGTraceSectionFound As Boolean
@@ -2007,7 +1998,6 @@ Public Class frmContainer
             Dim sSQL As String
             Dim cmd As OleDbCommand
             Dim dr As OleDbDataReader
-            Dim bOK As Boolean
             Dim jdx As Integer
             Dim lstRaw As List(Of String)
             Dim i As Integer
