@@ -201,10 +201,10 @@ Public Class NGTraceConfig
 
                 If StandAloneConn.SBusAutoStation Then
                     WriteIniFile(sSettingsfile, "GoOnline", "Station", CStr(StandAloneConn.SBusAddr))
-                    WriteIniFile(sSettingsfile, "GoOnline", "AutoStation", CStr(1))
+                    WriteIniFile(sSettingsfile, "GoOnline", "AutoStation", "1")
                 Else
                     WriteIniFile(sSettingsfile, "GoOnline", "Station", CStr(StandAloneConn.SBusAddr))
-                    WriteIniFile(sSettingsfile, "GoOnline", "AutoStation", CStr(0))
+                    WriteIniFile(sSettingsfile, "GoOnline", "AutoStation", "0")
                 End If
 
             Else
@@ -263,7 +263,7 @@ Public Class NGTraceConfig
 
         Try
 
-            WriteIniFile(sFile, "NGTrace", "Version", CStr(2))
+            WriteIniFile(sFile, "NGTrace", "Version", "2")
             WriteIniFile(sFile, "NGTrace", "UserBuffer", CStr(CInt(BufferType)))
 
             Select Case BufferType
@@ -571,8 +571,7 @@ Public Class NGTraceConfig
 
             Else
 
-                ' Media 0 marks an undefined start register.
-                If Buffer.StartMedia.Media <> 0 Then
+                If Buffer.StartMedia.Media <> PCDMediaType.Undefined Then
                     Name = Buffer.Title
                     BufferVers = 0
                     Enabled = True
@@ -637,7 +636,7 @@ Public Class NGTraceConfig
                     StandAloneConn.Mode = OnlineModes.Socket
                     WriteIniFile(sSettingsFile, "GoOnline", "CPU", 0)
                     WriteIniFile(sSettingsFile, "GoOnline", "Station", CStr(StandAloneConn.SBusAddr))
-                    WriteIniFile(sSettingsFile, "GoOnline", "AutoStation", CStr(1))
+                    WriteIniFile(sSettingsFile, "GoOnline", "AutoStation", "1")
                     StandAloneConn.SBusAutoStation = True
                     WriteIniFile(sSettingsFile, "GoOnline", "Retry", 3)
                     WriteIniFile(sSettingsFile, "GoOnline", "DontClose", 0)

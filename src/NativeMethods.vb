@@ -479,7 +479,7 @@ Public Class NativeMethods
             End If
             ' DLLLoaded records whether the channel settings were read. The disconnect, status and
             ' restart calls use it to decide whether to move the current directory again.
-            If Ret_Long = 0 Then
+            If Ret_Long = PCD_OK Then
                 modLogfile.newLogEvent(Now, EventSeverity.INFO, "SComm52 DLL loaded OK")
                 Me.DLLLoaded = True
             Else

@@ -434,10 +434,10 @@ Partial Public Class frmControl
     Private Function getOldWindowPosition() As Boolean
         Try
             If IO.File.Exists(BaseSettingsFileName) Then
-                Dim iVal As Integer = CInt(ReadIniFile(BaseSettingsFileName, "Window", "PosX", CStr(-1)))
-                Dim iPosY As Integer = CInt(ReadIniFile(BaseSettingsFileName, "Window", "PosY", CStr(-1)))
-                Dim iSizeX As Integer = CInt(ReadIniFile(BaseSettingsFileName, "Window", "SizeX", CStr(-1)))
-                Dim iSizeY As Integer = CInt(ReadIniFile(BaseSettingsFileName, "Window", "SizeY", CStr(-1)))
+                Dim iVal As Integer = CInt(ReadIniFile(BaseSettingsFileName, "Window", "PosX", "-1"))
+                Dim iPosY As Integer = CInt(ReadIniFile(BaseSettingsFileName, "Window", "PosY", "-1"))
+                Dim iSizeX As Integer = CInt(ReadIniFile(BaseSettingsFileName, "Window", "SizeX", "-1"))
+                Dim iSizeY As Integer = CInt(ReadIniFile(BaseSettingsFileName, "Window", "SizeY", "-1"))
                 Me.Visible = True
 
                 Dim iWidth As Integer = Screen.PrimaryScreen.WorkingArea.Width
@@ -968,7 +968,7 @@ Partial Public Class frmControl
     Private Sub callConnect()
         Try
             If _ConnOpeningOrClosing Then Exit Sub
-            If CInt(NGT_ChannelInfo.Buffer.StartMedia.Media) <> 0 Or NGT_ChannelInfo.Buffer.BufferAddressInConfig Then
+            If NGT_ChannelInfo.Buffer.StartMedia.Media <> PCDMediaType.Undefined Or NGT_ChannelInfo.Buffer.BufferAddressInConfig Then
                 If IsNothing(pg5Gate) Then
                     newLogEvent(Now, EventSeverity.INFO, "Connect command received from User Interface")
                     If setPG5Port() Then
@@ -1442,11 +1442,11 @@ Partial Public Class frmControl
                             End If
                             'Do not add a new buffer if the circular buffer (BufferType = Events) has been defined
                         Else
-                            newLogEvent(Now, EventSeverity.INFO, "PCD_Conn Restart: No new buffer (buffer type is: " & CStr(ActiveContainer.BufferType.ToString) & ")")
+                            newLogEvent(Now, EventSeverity.INFO, "PCD_Conn Restart: No new buffer (buffer type is: " & ActiveContainer.BufferType.ToString & ")")
                         End If
                     End If
 
-                    If ActiveContainer.newMessage(NGT_ChannelInfo, "New PCD_Conn status: " & CStr(rStat.ToString)) = False Then
+                    If ActiveContainer.newMessage(NGT_ChannelInfo, "New PCD_Conn status: " & rStat.ToString) = False Then
                         newLogEvent(Now, EventSeverity.WARN, "Failed to add new message to ActiveContainer")
                     End If
                 End If
