@@ -440,7 +440,6 @@ Public Class DataBuffer
     ''' <param name="timeOffsetMS">Time offset in ms related to the device startup</param>
     ''' <param name="values">Values provided by the controller and converted to integers</param>
     Friend Sub AddRecordRaw(ByVal timeOffsetMS As Long, ByVal values As List(Of Integer))
-        Dim valuesList As New List(Of KeyValuePair(Of String, Integer))
 
         Try
             If Not BufferFull Then
@@ -489,7 +488,6 @@ Public Class DataBuffer
                 WR.Item(2) = timeOffsetFormatted
 
                 'Add values
-                Dim nbr As Integer = 0      'nbr. of works used to store the value in the input stream
                 Dim valueCol As Integer = 3   'first value location in datarow
                 ' The AppID is read from the second value before the loop. A public event record
                 ' with fewer than two values throws and is dropped.
@@ -585,7 +583,6 @@ Public Class DataBuffer
     End Sub
 
     Friend Sub AddMessageRecord(ByVal timeOffsetMS As Long, ByVal iRows As Integer, sMessage As String)
-        Dim valuesList As New List(Of KeyValuePair(Of String, Integer))
 
         Try
             If Not BufferFull Then
@@ -697,7 +694,6 @@ Public Class DataBuffer
     Private Function getHHMMSS(ByRef lMS As Long)
         Try
 
-            Dim lMilliSecs As Integer = lMS Mod 1000
             Dim lSeconds As Integer = lMS \ 1000
 
             Dim lSecs As Integer = lSeconds Mod 60
@@ -723,7 +719,6 @@ Public Class DataBuffer
     ''' <param name="timeOffsetMS">Time Offset in ms related to the controller startup or adjusted</param>
     ''' <param name="sValues">String values which need to be extracted and converted by the class</param>
     Friend Sub AddRecordString(ByVal timeOffsetMS As Long, ByVal sValues As List(Of String))
-        Dim valuesList As New List(Of KeyValuePair(Of String, Integer))
 
         Try
 
@@ -908,7 +903,6 @@ Public Class DataBuffer
     End Sub
 
     Friend Sub AddRecordIntString(ByVal timeOffsetMS As Long, ByVal sValues As List(Of String))
-        Dim valuesList As New List(Of KeyValuePair(Of String, Integer))
 
         Try
 
@@ -1109,7 +1103,6 @@ Public Class DataBuffer
 
             ' Decode Date and Time values.
             Dim regArray(5) As Long
-            Dim dtTimevar1 As String = ""
 
             ' The decimal digits are read from the left as month, day, hour, minute, second, e.g.
             ' 312143005 splits into 3, 12, 14, 30, 5. The year comes from the caller.

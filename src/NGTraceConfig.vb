@@ -319,7 +319,6 @@ Public Class NGTraceConfig
                     WriteIniFile(sFile, "USER_BUFFER", "CloseNgt", "")
 
                     'write columns
-                    Dim iIndex As Integer = 1
                     'there are no columns => just 0
                     WriteIniFile(sFile, "USER_BUFFER", "Column", 0)
 
@@ -616,7 +615,6 @@ Public Class NGTraceConfig
     Friend Function readStandAloneOnlineSettings(ByRef sSettingsFile As String) As Boolean
 
         Dim value As String = ""
-        Dim ival As Integer = 0
         Try
             If File.Exists(sSettingsFile) Then
 
@@ -683,8 +681,6 @@ Public Class NGTraceConfig
     ''' </summary>
     Private Function readStandardBuffer(ByRef sSettingsFile As String) As Boolean
 
-        Dim value As String = ""
-        Dim ival As Integer = 0
         Try
             If File.Exists(sSettingsFile) Then
                 'read the vars
@@ -724,8 +720,6 @@ Public Class NGTraceConfig
     ''' </summary>
     Private Function readPublicEventBuffer(ByRef sSettingsFile As String) As Boolean
 
-        Dim value As String = ""
-        Dim ival As Integer = 0
         Try
             If File.Exists(sSettingsFile) Then
                 Buffer.StartMedia = getPublicStartReg(sSettingsFile)
@@ -796,8 +790,6 @@ Public Class NGTraceConfig
 
     Private Function readUserBuffer(ByRef sSettingsFile As String) As Boolean
 
-        Dim value As String = ""
-        Dim ival As Integer = 0
         Dim sColData As String
         Dim iCol As Integer = 0
         Try

@@ -1098,8 +1098,6 @@ Public Class NativeMethods
     ''' with readPCD unchanged.
     ''' </summary>
     Friend Function PCD_READFWVERSION_SCOM(ByRef readPCD As PCDInfo) As Boolean
-        Dim sEvent As String = ""
-        Dim tmp As Boolean = False
 
         Try
             Me.PCDSemaphore.WaitOne()

@@ -200,7 +200,6 @@ Public Class PG5Gateway
         Dim feld() As String
         Dim sDataType, sAddress, sName, sComment As String
         Dim bDataLine As Boolean
-        Dim iLine As Integer = 0
 
         Try
             ' Symbols is replaced at the start, so the caller's container is discarded even when
@@ -277,7 +276,6 @@ Public Class PG5Gateway
         Dim feld() As String
         Dim sDataType, sAddress, sName, sComment As String
         Dim bDataLine As Boolean
-        Dim iLine As Integer = 0
         Dim sLine As String
 
         Try
@@ -299,10 +297,6 @@ Public Class PG5Gateway
                     process = Process.Start(reader)
 
                     Do While Not process.StandardOutput.EndOfStream
-                        iLine += 1
-                        If iLine > 4 Then
-                            Dim xi As Integer = 123
-                        End If
                         sLine = process.StandardOutput.ReadLine
 
                         ' Symbol rows are taken only between the "PUBLIC SYMBOL TABLE" line and
@@ -889,7 +883,7 @@ Public Class PG5Gateway
         Dim iLastRec As Integer
 
         Try
-            '   Fix problem when then counter of PCD_Conn DB is reset:
+            '   Fix problem when then counter of the PCD DB is reset:
             If _NGTraceConfig.DataBlock.TotalRecords < _NGTraceConfig.DataBlock.LastTotalRecords Then
                 iLastRec = 0
                 newLogEvent(Now, EventSeverity.INFO, "PG5Gateway info: Detected buffer reset on PCD_Conn")

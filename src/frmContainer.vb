@@ -1615,7 +1615,6 @@ Public Class frmContainer
     ''' sFileName receives the file chosen in the dialog; its value on entry is not used.
     ''' </summary>
     Friend Function importBuffersFromExcel(ByRef sFileName As String) As Boolean
-        Dim misValue As Object = System.Reflection.Missing.Value
         Dim bufferCfg As BufferConfig
         Dim sConfigSheet As String
         Dim dbuffer As DataBuffer

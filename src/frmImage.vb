@@ -60,7 +60,6 @@ Public Class frmImage
 #Region " Picturebox "
 
     Private Sub pbxImage_Click(sender As Object, e As System.Windows.Forms.MouseEventArgs) Handles pbxImage.Click
-        Dim Pnt As New Point(e.X, e.Y) 'Point that was clicked
 
         Me.Cursor = Cursors.Cross
 
