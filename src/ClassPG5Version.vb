@@ -178,7 +178,7 @@ Public Class ClassPG5Version
     Private Function GetFileVersionInfo(filename As String) As String
         Dim info As FileVersionInfo
         Dim parts() As String
-        Dim number, x, y, z As String
+        Dim x, y, z As String
 
         Try
             info = FileVersionInfo.GetVersionInfo(filename)
@@ -189,8 +189,7 @@ Public Class ClassPG5Version
             y = parts(1)
             ' A version of two parts, e.g. "2.1", has no third part.
             If parts.Length > 2 Then z = "." & parts(2) Else z = ""
-            number = x & "." & y & z
-            Return number
+            Return x & "." & y & z
 
         Catch ex As Exception
             Return ""

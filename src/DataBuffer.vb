@@ -1118,12 +1118,9 @@ Public Class DataBuffer
             regArray(3) = reg \ 100
             regArray(4) = reg Mod 100
 
-            Dim value1 As DateTime
             ' Out-of-range parts (month 13, minute 60) make the constructor throw and return the
             ' fallback.
-            value1 = New Date(year, regArray(0), regArray(1), regArray(2), regArray(3), regArray(4))
-
-            Return value1
+            Return New Date(year, regArray(0), regArray(1), regArray(2), regArray(3), regArray(4))
         Catch ex As Exception
             Return New DateTime(2000, 1, 1)
         End Try

@@ -431,10 +431,9 @@ Public Class NativeMethods
                 'The PCD/LinkName file, ie PCD.5hw to be able to retrieve the correct 
                 'NG01.5hw or NG04.5hw GoOnline link
                 Dim sAppDir As String = System.IO.Path.GetDirectoryName(sIniFile)
-                Dim sAppDir2() As String = sAppDir.Split("\"c, "/"c)
-                Dim sAppName As String = sAppDir2(sAppDir2.Length - 1)
+                Dim sAppDirParts() As String = sAppDir.Split("\"c, "/"c)
+                Dim sAppName As String = sAppDirParts(sAppDirParts.Length - 1)
 
-                Dim iniFolder2 As String = System.IO.Path.GetDirectoryName(sIniFile)
                 ' The ini file's folder name doubles as the .5hw file name. For C:\Proj\NG01\app.x
                 ' the file read is C:\Proj\NG01\NG01.5hw.
                 Dim sSms5hw As String = sAppDir & "\" & sAppName & ".5hw"

@@ -660,7 +660,6 @@ Public Class PG5Gateway
 
     ' RRMMTTHHNNSS implemented to increase range of NTGRACE2 from Jan to Nov year20xx
     Private Function getDateTime(ByVal year As Integer, reg As Long) As DateTime
-        Dim result As DateTime
         Dim aMonth(5) As Long
 
 
@@ -682,9 +681,7 @@ Public Class PG5Gateway
 
             aMonth(4) = reg Mod 100
 
-            result = New DateTime(year, aMonth(0), aMonth(1), aMonth(2), aMonth(3), aMonth(4))
-
-            Return result
+            Return New DateTime(year, aMonth(0), aMonth(1), aMonth(2), aMonth(3), aMonth(4))
 
         Catch ex As Exception
             Return #1/1/2000#

@@ -1636,13 +1636,11 @@ Partial Public Class frmControl
 
 #Region "Utilities"
     Friend Function testExcelApplication() As Integer
-        Dim iExcelVersion As Integer = 0
         Dim Excelx As Object = Nothing
         Try
             System.Threading.Thread.CurrentThread.CurrentCulture = New System.Globalization.CultureInfo("en-US")
             Excelx = CreateObject("Excel.application", "")
-            iExcelVersion = CInt(Val(Excelx.Version))
-            Return iExcelVersion
+            Return CInt(Val(Excelx.Version))
         Catch ex As Exception
             newLogEvent(Now, EventSeverity.ERRO, "testExcelApplication error (no Excel found): " & ex.Message)
             Return 0
