@@ -904,7 +904,7 @@ Public Class NativeMethods
             If Me.Ret_Long > 0 Then
                 ' Set Mode Error
                 Call COM_ERROR_HANDLER(Me.Ret_Long)
-                Me.PCD_Conn.ErrMsg = "PCD_Conn Set Stop Error : " & Me.PCD_Conn.ErrMsg
+                Me.PCD_Conn.ErrMsg = "PCD Set Stop Error : " & Me.PCD_Conn.ErrMsg
                 Return False
             End If
             If Me.PCD_Conn.TraceRW Then
@@ -913,7 +913,7 @@ Public Class NativeMethods
             Return True
 
         Catch exp As Exception
-            Me.PCD_Conn.ErrMsg = "PCD_Conn Set Restart Error : " & exp.Message
+            Me.PCD_Conn.ErrMsg = "PCD Set Restart Error : " & exp.Message
             Return False
         Finally
             If Me.PCD_Conn.ErrMsg.Length <> 0 Then

@@ -400,7 +400,7 @@ Public Class PG5Gateway
                     End If
 
                     If Not ReadPCDInfo() Then
-                        DisplayStatus(MessageTypes.Error, "PCD_Conn information invalid !", True)
+                        DisplayStatus(MessageTypes.Error, "PCD information invalid !", True)
                         Dim ErrMsg As String = _PG5Connector.Connector.ErrMsg
                         ClosePG5()
 
@@ -883,7 +883,7 @@ Public Class PG5Gateway
             '   Fix problem when then counter of the PCD DB is reset:
             If _NGTraceConfig.DataBlock.TotalRecords < _NGTraceConfig.DataBlock.LastTotalRecords Then
                 iLastRec = 0
-                newLogEvent(Now, EventSeverity.INFO, "PG5Gateway info: Detected buffer reset on PCD_Conn")
+                newLogEvent(Now, EventSeverity.INFO, "PG5Gateway info: Detected buffer reset on PCD")
             Else
                 iLastRec = _NGTraceConfig.DataBlock.LastRecordPointer
             End If
@@ -929,7 +929,7 @@ Public Class PG5Gateway
             'Display status message in case of Status changement
             If _LastPCDStatus <> Status Then
                 bIsNewStatus = True
-                _msg = "PCD_Conn status changed to " & Status.ToString
+                _msg = "PCD status changed to " & Status.ToString
 
                 If Status = PCD_STATUS.PCD_RUN Then
                     DisplayStatus(MessageTypes.Normal, _msg, False)

@@ -56,7 +56,7 @@ Partial Class frmAboutBox
         Me.Label2.Name = "Label2"
         Me.Label2.Size = New System.Drawing.Size(232, 26)
         Me.Label2.TabIndex = 17
-        Me.Label2.Text = "A software to read value buffers from Saia PCDConnection " & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "contro" &
+        Me.Label2.Text = "A software to read value buffers from Saia PCD " & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10) & "contro" &
     "llers."
         '
         'LabelProductName

@@ -200,7 +200,7 @@ Partial Class frmConfiguration
         Me.ckbExportRaw.Name = "ckbExportRaw"
         Me.ckbExportRaw.Size = New System.Drawing.Size(165, 17)
         Me.ckbExportRaw.TabIndex = 22
-        Me.ckbExportRaw.Text = "Export raw data (PCDConnection values)"
+        Me.ckbExportRaw.Text = "Export raw data (PCD values)"
         Me.ckbExportRaw.UseVisualStyleBackColor = True
         '
         'ckbQuickExport

@@ -107,7 +107,7 @@ Partial Class frmControl
         Me.btnEditBufferConfig.Size = New System.Drawing.Size(74, 26)
         Me.btnEditBufferConfig.TabIndex = 8
         Me.btnEditBufferConfig.Text = "Edit Buffer"
-        Me.ttpControls.SetToolTip(Me.btnEditBufferConfig, "Edit buffer configuation to define which values to record on the PCD_Conn")
+        Me.ttpControls.SetToolTip(Me.btnEditBufferConfig, "Edit buffer configuation to define which values to record on the PCD")
         Me.btnEditBufferConfig.UseVisualStyleBackColor = true
         '
         'btnEditSettings
@@ -173,7 +173,7 @@ Partial Class frmControl
         Me.btnEditOnline.Size = New System.Drawing.Size(70, 26)
         Me.btnEditOnline.TabIndex = 9
         Me.btnEditOnline.Text = "Edit Online"
-        Me.ttpControls.SetToolTip(Me.btnEditOnline, "Edit a PCD_Conn Register value")
+        Me.ttpControls.SetToolTip(Me.btnEditOnline, "Edit a PCD Register value")
         Me.btnEditOnline.UseVisualStyleBackColor = true
         '
         'btnClear

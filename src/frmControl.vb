@@ -162,15 +162,15 @@ Partial Public Class frmControl
             setConnStatus(MessageTypes.Normal, "Offline")
             If IsPG5AddOn = False Then
                 If NGT_ChannelInfo.AutoConnect = 1 Then
-                    newLogEvent(Now, EventSeverity.INFO, "Try connect PCD_Conn (AutoConnect is set)")
+                    newLogEvent(Now, EventSeverity.INFO, "Try connect PCD (AutoConnect is set)")
                     'Automatically try connect and start
                     callConnect()
                     callStartStop(False)
                 Else
-                    newLogEvent(Now, EventSeverity.INFO, "Do not yet connect PCD_Conn (AutoConnect is not set)")
+                    newLogEvent(Now, EventSeverity.INFO, "Do not yet connect PCD (AutoConnect is not set)")
                 End If
             Else
-                newLogEvent(Now, EventSeverity.INFO, "Do not yet connect PCD_Conn (started as PG5 Add-On)")
+                newLogEvent(Now, EventSeverity.INFO, "Do not yet connect PCD (started as PG5 Add-On)")
             End If
 
         Catch ex As Exception
@@ -685,7 +685,7 @@ Partial Public Class frmControl
                 If pg5Gate.GetSymbolNamesFromSy5(sSymbolFile, NGT_ChannelInfo.PG5Symbols) Then
                     Return True
                 Else
-                    newLogEvent(Now, EventSeverity.WARN, "Failed to extract symbol names from PCD_Conn file '" & sSymbolFile & "'")
+                    newLogEvent(Now, EventSeverity.WARN, "Failed to extract symbol names from PCD file '" & sSymbolFile & "'")
                 End If
             Else
                 newLogEvent(Now, EventSeverity.WARN, "Could not find _Global.sy5 file in '" & sDirectory & "' for extration of symbol names")
@@ -977,7 +977,7 @@ Partial Public Class frmControl
                         _TraceStatus = TraceStatuses.Disconnected
                         Beep()
                         ' The gateway is still Nothing when making it failed.
-                        MsgBox("PCD_Conn connection aborted !" & vbCrLf & If(pg5Gate Is Nothing, "", pg5Gate.Conn.ErrMsg))
+                        MsgBox("PCD connection aborted !" & vbCrLf & If(pg5Gate Is Nothing, "", pg5Gate.Conn.ErrMsg))
                     End If
                 ElseIf pg5Gate.Conn.Connected Then
                     newLogEvent(Now, EventSeverity.INFO, "Disconnect command received from User Interface")
@@ -993,7 +993,7 @@ Partial Public Class frmControl
                     Else
                         _TraceStatus = TraceStatuses.Disconnected
                         Beep()
-                        MsgBox("PCD_Conn connection aborted !" & vbCrLf & pg5Gate.Conn.ErrMsg)
+                        MsgBox("PCD connection aborted !" & vbCrLf & pg5Gate.Conn.ErrMsg)
                     End If
                 End If
                 setGUIControlButtons()
@@ -1152,13 +1152,13 @@ Partial Public Class frmControl
                     ReadTimer.Enabled = False
                     ActiveContainer.newMessage(NGT_ChannelInfo, "Paused by user")
                     _TraceStatus = TraceStatuses.Paused
-                    setAppStatus(MessageTypes.Normal, "Reading PCD_Conn buffer paused")
+                    setAppStatus(MessageTypes.Normal, "Reading PCD buffer paused")
                 Case TraceStatuses.Paused
                     newLogEvent(Now, EventSeverity.INFO, "Continue command received from User Interface")
                     ActiveContainer.newMessage(NGT_ChannelInfo, "Continued by user")
                     ReadTimer.Enabled = True
                     _TraceStatus = TraceStatuses.Running
-                    setAppStatus(MessageTypes.Normal, "Reading PCD_Conn buffer...")
+                    setAppStatus(MessageTypes.Normal, "Reading PCD buffer...")
                     ActiveContainer.selectLastBuffer()
                 Case Else
                     newLogEvent(Now, EventSeverity.ERRO, "Pause command received from User Interface without connection")
@@ -1175,7 +1175,7 @@ Partial Public Class frmControl
             Select Case _TraceStatus
                 Case TraceStatuses.Disconnected
                     newLogEvent(Now, EventSeverity.WARN, "Start command received from User Interface without connection")
-                    MessageBox.Show("Please first connect to the PCD_Conn before starting the trace.", DisplayName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show("Please first connect to the PCD before starting the trace.", DisplayName, MessageBoxButtons.OK, MessageBoxIcon.Information)
                 Case TraceStatuses.Initialized
                     If ActiveContainer.addBuffer("started by user") Then
                         newLogEvent(Now, EventSeverity.INFO, "Start command received from User Interface: Added new buffer")
@@ -1183,7 +1183,7 @@ Partial Public Class frmControl
                         ReadTimer.Interval = 200
                         ReadTimer.Enabled = True
                         _TraceStatus = TraceStatuses.Running
-                        setAppStatus(MessageTypes.Normal, "Reading PCD_Conn Buffer...")
+                        setAppStatus(MessageTypes.Normal, "Reading PCD Buffer...")
                     Else
                         newLogEvent(Now, EventSeverity.ERRO, "Start command received from User Interface: Failed to add new buffer")
                         setAppStatus(MessageTypes.Error, "Failed to add new buffer")
@@ -1199,7 +1199,7 @@ Partial Public Class frmControl
                         ReadTimer.Interval = 200
                         ReadTimer.Enabled = True
                         _TraceStatus = TraceStatuses.Running
-                        setAppStatus(MessageTypes.Normal, "Reading PCD_Conn Buffer...")
+                        setAppStatus(MessageTypes.Normal, "Reading PCD Buffer...")
                     Else
                         newLogEvent(Now, EventSeverity.ERRO, "Restart command received from User Interface: Failed to add new buffer")
                         setAppStatus(MessageTypes.Error, "Failed to add new buffer")
@@ -1213,14 +1213,14 @@ Partial Public Class frmControl
                             ReadTimer.Interval = 200
                             ReadTimer.Enabled = True
                             _TraceStatus = TraceStatuses.Running
-                            setAppStatus(MessageTypes.Normal, "Reading PCD_Conn Buffer...")
+                            setAppStatus(MessageTypes.Normal, "Reading PCD Buffer...")
                         End If
                     Else
                         newLogEvent(Now, EventSeverity.INFO, "Stop command received from User Interface")
                         ReadTimer.Enabled = False
                         ActiveContainer.newMessage(NGT_ChannelInfo, "Stopped by user")
                         _TraceStatus = TraceStatuses.Stopped
-                        setAppStatus(MessageTypes.Normal, "Reading PCD_Conn Buffer stopped")
+                        setAppStatus(MessageTypes.Normal, "Reading PCD Buffer stopped")
                     End If
             End Select
             setGUIControlButtons()
@@ -1319,7 +1319,7 @@ Partial Public Class frmControl
                 EditOnline.StartPosition = FormStartPosition.CenterParent
                 EditOnline.ShowDialog()
             Else
-                MessageBox.Show("No valid PCD_Conn media is defined as Edit Data Register.", DisplayName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                MessageBox.Show("No valid PCD media is defined as Edit Data Register.", DisplayName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
         Catch ex As Exception
             newLogEvent(Now, EventSeverity.ERRO, "btnExport_Click error: " & ex.Message)
@@ -1424,7 +1424,7 @@ Partial Public Class frmControl
         Try
             _ReadTimerBusy = True
             If NGT_ChannelInfo.ChannelReady Then
-                setAppStatus(MessageTypes.Normal, "Reading PCD_Conn buffer" & New String("."c, _ReadIndicator))
+                setAppStatus(MessageTypes.Normal, "Reading PCD buffer" & New String("."c, _ReadIndicator))
                 _ReadIndicator += 1
                 If _ReadIndicator > 9 Then
                     _ReadIndicator = 1
@@ -1435,18 +1435,18 @@ Partial Public Class frmControl
                         If ActiveContainer.BufferType = BufferTypes.User Then
                             'Add new buffer page if the statistics buffer (BufferType = user) in container and
                             'if PCD did a Restart i.e. if PCD comes back to RUN after a period of STOP (STOP_C, STOP_S, STOP_B, STOP_E etc)
-                            If ActiveContainer.addBuffer("started because of PCD_Conn Restart") Then
-                                newLogEvent(Now, EventSeverity.INFO, "Add new NG-Trace buffer (PCD_Conn Restart)")
+                            If ActiveContainer.addBuffer("started because of PCD Restart") Then
+                                newLogEvent(Now, EventSeverity.INFO, "Add new NG-Trace buffer (PCD Restart)")
                             Else
-                                newLogEvent(Now, EventSeverity.ERRO, "Failed to add new NG-Trace buffer (PCD_Conn Restart)")
+                                newLogEvent(Now, EventSeverity.ERRO, "Failed to add new NG-Trace buffer (PCD Restart)")
                             End If
                             'Do not add a new buffer if the circular buffer (BufferType = Events) has been defined
                         Else
-                            newLogEvent(Now, EventSeverity.INFO, "PCD_Conn Restart: No new buffer (buffer type is: " & ActiveContainer.BufferType.ToString & ")")
+                            newLogEvent(Now, EventSeverity.INFO, "PCD Restart: No new buffer (buffer type is: " & ActiveContainer.BufferType.ToString & ")")
                         End If
                     End If
 
-                    If ActiveContainer.newMessage(NGT_ChannelInfo, "New PCD_Conn status: " & rStat.ToString) = False Then
+                    If ActiveContainer.newMessage(NGT_ChannelInfo, "New PCD status: " & rStat.ToString) = False Then
                         newLogEvent(Now, EventSeverity.WARN, "Failed to add new message to ActiveContainer")
                     End If
                 End If
@@ -1481,7 +1481,7 @@ Partial Public Class frmControl
                             If ActiveContainer.newData(NGT_ChannelInfo, objValues) = False Then
                                 newLogEvent(Now, EventSeverity.WARN, "Failed to add new data to ActiveContainer: Disable the buffer")
                                 callStartStop(False)
-                                setAppStatus(MessageTypes.Warning, "Reading PCD_Conn Buffer stopped (buffer full)")
+                                setAppStatus(MessageTypes.Warning, "Reading PCD Buffer stopped (buffer full)")
                             End If
                         End If
                     End If
@@ -1496,7 +1496,7 @@ Partial Public Class frmControl
                     If rStat = PCD_Status.PCD_RUN Then
                         newLogEvent(Now, EventSeverity.ERRO, sBuff & " error: " & pg5Gate.ErrorText)
                     Else
-                        newLogEvent(Now, EventSeverity.TRCE, sBuff & ": Ignoring failed ReadDBHeader (PCD_Conn not in RUN)")
+                        newLogEvent(Now, EventSeverity.TRCE, sBuff & ": Ignoring failed ReadDBHeader (PCD not in RUN)")
                     End If
                 End If
             End If
@@ -1581,14 +1581,14 @@ Partial Public Class frmControl
                 Case 1
                     newLogEvent(Now, EventSeverity.INFO, "executePCDCommand: Clear all NG-Trace buffers (" & iCmd & ")")
                     clearBuffer(-2)
-                    ActiveContainer.addBuffer("start command from PCD_Conn (" & iCmd & ")")
+                    ActiveContainer.addBuffer("start command from PCD (" & iCmd & ")")
                 Case 2
                     newLogEvent(Now, EventSeverity.INFO, "executePCDCommand: Add new NG-Trace buffer (" & iCmd & ")")
-                    ActiveContainer.addBuffer("start command from PCD_Conn (" & iCmd & ")")
+                    ActiveContainer.addBuffer("start command from PCD (" & iCmd & ")")
                 Case 3
                     newLogEvent(Now, EventSeverity.INFO, "executePCDCommand: Clear NG-Trace buffer except the remanent (first) (" & iCmd & ")")
                     clearBuffer(-1)
-                    ActiveContainer.addBuffer("start command from PCD_Conn (" & iCmd & ")")
+                    ActiveContainer.addBuffer("start command from PCD (" & iCmd & ")")
                 Case 8
                     Dim sExportFileName As String = NGT_ChannelInfo.getExportFileName()
                     newLogEvent(Now, EventSeverity.INFO, "executePCDCommand: Export buffers to file '" & sExportFileName & "' (" & iCmd & ")")
@@ -1605,9 +1605,9 @@ Partial Public Class frmControl
     Private Sub resetPCDCommand()
         Try
             If pg5Gate.resetPCDCommand Then
-                newLogEvent(Now, EventSeverity.INFO, "Successfully reset PCD_Conn command to 0")
+                newLogEvent(Now, EventSeverity.INFO, "Successfully reset PCD command to 0")
             Else
-                newLogEvent(Now, EventSeverity.WARN, "Failed to reset PCD_Conn command to 0")
+                newLogEvent(Now, EventSeverity.WARN, "Failed to reset PCD command to 0")
             End If
         Catch ex As Exception
             newLogEvent(Now, EventSeverity.ERRO, "resetPCDCommand error: " & ex.Message)

@@ -155,8 +155,8 @@ Public Class frmDataGrid
                 dgvValues.Columns("TimeOffsetFormatted").SortMode = DataGridViewColumnSortMode.NotSortable
             End If
 
-            If dgvValues.Columns.Contains("PCD_Conn-Time") Then
-                If _ShowPCDTime Then dgvValues.Columns("PCD_Conn-Time").Visible = True Else dgvValues.Columns("PCD_Conn-Time").Visible = False
+            If dgvValues.Columns.Contains("PCD-Time") Then
+                If _ShowPCDTime Then dgvValues.Columns("PCD-Time").Visible = True Else dgvValues.Columns("PCD-Time").Visible = False
             End If
 
             For Each colConf As BufferColumnConfig In ConfigList

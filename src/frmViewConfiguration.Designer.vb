@@ -221,7 +221,7 @@ Partial Class frmViewConfiguration
         Me.ckbShowPCDTimeCol.Name = "ckbShowPCDTimeCol"
         Me.ckbShowPCDTimeCol.Size = New System.Drawing.Size(203, 17)
         Me.ckbShowPCDTimeCol.TabIndex = 1
-        Me.ckbShowPCDTimeCol.Text = "Show PCDConnection-Time (millisecond counter)"
+        Me.ckbShowPCDTimeCol.Text = "Show PCD-Time (millisecond counter)"
         Me.ckbShowPCDTimeCol.UseVisualStyleBackColor = True
         Me.ckbShowPCDTimeCol.Visible = False
         '
@@ -232,7 +232,7 @@ Partial Class frmViewConfiguration
         Me.ckbShowTimeOffsetCol.Name = "ckbShowTimeOffsetCol"
         Me.ckbShowTimeOffsetCol.Size = New System.Drawing.Size(172, 17)
         Me.ckbShowTimeOffsetCol.TabIndex = 2
-        Me.ckbShowTimeOffsetCol.Text = "Show PCDConnection Time Offset column"
+        Me.ckbShowTimeOffsetCol.Text = "Show PCD Time Offset column"
         Me.ckbShowTimeOffsetCol.UseVisualStyleBackColor = True
         '
         'cmbOffsetTimeFormat
@@ -251,7 +251,7 @@ Partial Class frmViewConfiguration
         Me.lblOffsetTimeFormat.Name = "lblOffsetTimeFormat"
         Me.lblOffsetTimeFormat.Size = New System.Drawing.Size(121, 13)
         Me.lblOffsetTimeFormat.TabIndex = 4
-        Me.lblOffsetTimeFormat.Text = "PCDConnection Offset Time format:"
+        Me.lblOffsetTimeFormat.Text = "PCD Offset Time format:"
         '
         'frmViewConfiguration
         '

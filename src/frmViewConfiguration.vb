@@ -126,7 +126,7 @@ Public Class frmViewConfiguration
                 ' holds at this point.
                 If frmControl.writeViewSettings(_Config) Then
                     MessageBox.Show("View settings correcly written to settings file." & vbNewLine & vbNewLine & _
-                                    "The new settings will be applied the next time the connection to the PCD_Conn is established.", _
+                                    "The new settings will be applied the next time the connection to the PCD is established.", _
                                     "Edit view settings check", MessageBoxButtons.OK, MessageBoxIcon.Asterisk)
                 End If
 
